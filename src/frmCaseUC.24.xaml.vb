@@ -1,0 +1,4 @@
+Partial Public Class frmCaseUC
+    Inherits System.Windows.Controls.UserControl
+
+End Class

@@ -1,0 +1,7 @@
+Partial Public Class frmCaseUC
+    Inherits System.Windows.Controls.UserControl
+
+#Region "Controls"
+#End Region
+
+End Class

@@ -1,0 +1,87 @@
+Imports System
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports System.Runtime.InteropServices
+Imports System.Security.Permissions
+
+Module modWin32
+    'Handy constants...
+    Public Const CB_GETITEMHEIGHT = &H154
+    Public Const HWND_TOPMOST = -1
+    Public Const SWP_NOSIZE = &H1
+    Public Const SWP_NOMOVE = &H2
+
+    Public Const SW_SHOWNORMAL = 1
+
+    ' Get Device Caps constant.
+    Private Const LOGPIXELSX = 88    ' Logical pixels per inch in X
+    Private Const LOGPIXELSY = 90    ' Logical pixels per inch in Y
+
+    'direction constants
+    Public Const DIRECTION_VERTICAL = 1
+    Public Const DIRECTION_HORIZONTAL = 0
+
+    'New pen -
+    Public Declare Function CreatePen Lib "gdi32" Alias "CreatePen" (ByVal nPenStyle As Long, ByVal nWidth As Long, ByVal crcolor As Long) As Long
+    Public Declare Function SelectObject Lib "gdi32" Alias "SelectObject" (ByVal hdc As Long, ByVal hObject As Long) As Long
+    Public Declare Function DeleteObject Lib "gdi32" Alias "DeleteObject" (ByVal hObject As Long) As Long
+    Public Declare Function LineTo Lib "gdi32" Alias "LineTo" (ByVal hdc As Long, ByVal X As Long, ByVal Y As Long) As Long
+
+    'Drawing rectangles...
+    Public Declare Function Rectangle Lib "gdi32" Alias "Rectangle" (ByVal hdc As Long, ByVal X1 As Long, ByVal Y1 As Long, ByVal x2 As Long, ByVal y2 As Long) As Long
+    Public Declare Function CreateSolidBrush Lib "gdi32" Alias "CreateSolidBrush" (ByVal crcolor As Long) As Long
+
+    'keep window on top - set position
+    Public Declare Function SetWindowPos& Lib "user32" (ByVal hwnd As Long, ByVal hWndInsertAfter As Long, ByVal X As Long, ByVal Y As Long, ByVal cx As Long, ByVal cy As Long, ByVal wFlags As Long)
+
+    'run shell functions...
+    Public Declare Function ShellExecute& Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Long, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nshowCmd As Long)
+
+    ' API function declarations.
+    Private Declare Function apiGetDC Lib "user32" Alias "GetDC" (ByVal hwnd As Long) As Long
+    Private Declare Function apiReleaseDC Lib "user32" Alias "ReleaseDC" (ByVal hwnd As Long, ByVal hdc As Long) As Long
+    Private Declare Function apiGetDeviceCaps Lib "gdi32" Alias "GetDeviceCaps" (ByVal hdc As Long, ByVal nIndex As Long) As Long
+    Private Declare Function MoveWindow Lib "user32" Alias "MoveWindow" (ByVal hwnd As Long, ByVal X As Long, ByVal Y As Long, ByVal nWidth As Long, ByVal nHeight As Long, ByVal bRepaint As Long) As Long
+
+    ' Returns a number formatted to the required number of significant figures using String functions
+    Public Function FormatSF(ByVal dblInput As Double, ByVal intSF As Integer) As String
+
+        Dim strTmp As String
+        Dim intPwr, intSign As Integer
+
+        ' Zero is handled here because Log10(0) is negative infinity.
+        If dblInput = 0 Then
+            FormatSF = CStr(0)
+        Else
+            intSign = Math.Sign(dblInput)
+            ' This is the decimal exponent of the leading digit, floored. For example, 1234.5
+            ' gives 3, and 0.0456 gives -2.
+            intPwr = Int(CDbl(Math.Log10(Math.Abs(dblInput))))
+            ' Shifts so that intSF digits sit before the point, then rounds half to even. For
+            ' example, 1234.5 with 3 figures gives 123.45, which rounds to 123.
+            strTmp = CStr(Math.Round(dblInput * 10 ^ (intSF - 1 - intPwr)))
+            ' Shifts back. Continuing the example, 123 times 10 gives 1230.
+            strTmp = CStr(CDbl(strTmp) * 10 ^ (intPwr - (intSF - 1)))
+
+            If InStr(strTmp, ".") = 0 Then
+                ' Whole results shorter than intSF get decimals from FormatNumber. For example, 5
+                ' with 3 figures becomes "5.00".
+                If Len(strTmp) < intSF Then
+                    strTmp = FormatNumber(CSng(strTmp), intSF - Len(strTmp))
+                End If
+            End If
+            'pad with trailing zeros after a decimal point
+            If intSF > 1 And Math.Abs(CDbl(strTmp)) < 1 Then
+                ' Appends zeros until the character intSF from the end is a significant digit. For
+                ' example, "0.5" with 3 figures becomes "0.500".
+                Do Until Left(Right(strTmp, intSF), 1) <> "0" And Left(Right(strTmp, intSF), 1) <> "." And Left(Right(strTmp, intSF), 1) <> "-"
+                    strTmp = strTmp & "0"
+                Loop
+            End If
+
+            FormatSF = strTmp
+        End If
+
+    End Function
+
+End Module
