@@ -1,5 +1,5 @@
 Imports PDA
-Namespace Global.LANNONOR
+Namespace LANNONOR
 ''' <summary>
 ''' Plain holder for one gas; the fields have no validation, and the numbers start at zero.
 ''' </summary>

@@ -1,5 +1,5 @@
 Imports PDA
-Namespace Global.LANNONOR
+Namespace LANNONOR
 Public Class GlassData
 
     ''' <summary>

@@ -1,5 +1,5 @@
 Imports PDA
-Namespace Global.LANNONOR
+Namespace LANNONOR
 Public Class GlazingCavityData
     Public FixedResistance As Single
 

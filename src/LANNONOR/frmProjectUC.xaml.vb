@@ -1,7 +1,7 @@
 Imports PDA
 Imports System.Windows.Controls
 
-Namespace Global.LANNONOR
+Namespace LANNONOR
 Partial Public Class frmProjectUC
     Inherits System.Windows.Controls.UserControl
 

@@ -1,6 +1,6 @@
 Imports PDA
 Imports System.Windows.Controls
-Namespace Global.LANNONOR
+Namespace LANNONOR
 Public Class graphPlot
     Public xmin As New System.Windows.Controls.TextBox 'used for axis scaling
     Public xmax As New System.Windows.Controls.TextBox

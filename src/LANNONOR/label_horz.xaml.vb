@@ -1,5 +1,5 @@
 Imports PDA
-Namespace Global.LANNONOR
+Namespace LANNONOR
 Partial Public Class label_horz
     Inherits System.Windows.Controls.UserControl
 
