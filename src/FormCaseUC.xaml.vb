@@ -30,7 +30,7 @@ Partial Public Class frmCaseUC
     ''' every field. Type 3 hides angle, width and spacing but keeps position and level. Any other
     ''' index, including 0, hides all blind fields.
     ''' </summary>
-    Private Sub cmbBlindExp_SelectionChanged()
+    Private Sub cmbBlindExp_SelectionChanged() Handles cmbBlindExp.SelectionChanged
         If boolCaseFormLoaded = True Then
             Cases(Caseid).intBlindType(intSurface) = cmbBlindExp.SelectedIndex 'blind
             ' 1 means an external blind and 0 an internal one, as the radio handlers set it.

@@ -10,7 +10,7 @@ Partial Public Class frmCaseUC
     Friend WithEvents warn_PlantPcgRad As PDA.myCustomControl.warn_tick
     Friend WithEvents trackPlantPcgRad As System.Windows.Controls.Slider
     Friend WithEvents txtPlantPcgRad As System.Windows.Controls.TextBox
-    Friend WithEvents DGWallMaterialExp As Microsoft.Windows.Controls.DataGrid
+    Friend WithEvents DGWallMaterialExp As System.Windows.Controls.DataGrid
     Friend WithEvents cmdMatdB As System.Windows.Controls.Button
     Friend WithEvents lblLowU As System.Windows.Controls.TextBlock
     Friend WithEvents lblHighU As System.Windows.Controls.TextBlock
@@ -198,7 +198,7 @@ Partial Public Class frmCaseUC
 
                 ' Copies the construction's layers onto every surface that uses it, then reruns
                 ' that surface.
-                Cases(Caseid).NLAY_in(intI) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intI)).nLayers(Cases(Caseid).sngIAMEXT(intI))
+                Cases(Caseid).NLAY_in(intI) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intI)).NumLayers(Cases(Caseid).sngIAMEXT(intI))
                 If Cases(Caseid).NLAY_in(intI) > 0 Then
                     ' Shortwave absorptance comes from the last layer and is stored as a
                     ' percentage. For example, 60 becomes 0.6.
@@ -259,7 +259,7 @@ Partial Public Class frmCaseUC
         For intI = 0 To Cases(Caseid).intNumb_Surfaces - 1
             If Cases(Caseid).intSurfaceConstruction(intI) = intConstruction Then
 
-                Cases(Caseid).NLAY_in(intI) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intI)).nLayers(Cases(Caseid).sngIAMEXT(intI))
+                Cases(Caseid).NLAY_in(intI) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intI)).NumLayers(Cases(Caseid).sngIAMEXT(intI))
                 If Cases(Caseid).NLAY_in(intI) > 0 Then
                     Cases(Caseid).sngSWAbsorb(intI) = MaterialFile.Fabrics(Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intI)).ConstrElemID(Cases(Caseid).NLAY_in(intI) - 1)).SW_Abs_In / 100
                     For intJ = 1 To Cases(Caseid).NLAY_in(intI)

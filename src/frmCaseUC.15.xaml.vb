@@ -8,13 +8,13 @@ Partial Public Class frmCaseUC
     Private Sub convertVent()
 
         ' -999 marks an unset value; all four must be set or both boxes show N/A.
-        If Cases.Item(Caseid).PDADepth > -999 And Cases.Item(Caseid).PDAHeight > -999 And Cases.Item(Caseid).PDALength > -999 And Cases.Item(Caseid).sngMaxVentRate > -999 Then
+        If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDAHeight > -999 And Cases(Caseid).PDALength > -999 And Cases(Caseid).sngMaxVentRate > -999 Then
             ' The factor 1000/3600 turns a per-hour figure in cubic metres into litres per second,
             ' e.g. rate 2 and height 3 give 2 × 3 × 1000 / 3600 = 1.67.
-            txtLitresPerSec.Text = (Cases.Item(Caseid).sngMaxVentRate * Cases.Item(Caseid).PDAHeight * 1000.0 / 3600.0).ToString("#0.00")
+            txtLitresPerSec.Text = (Cases(Caseid).sngMaxVentRate * Cases(Caseid).PDAHeight * 1000.0 / 3600.0).ToString("#0.00")
             ' With sngGainPower(2) zero or negative the per-person figure is shown as N/A.
-            If Cases.Item(Caseid).sngGainPower(2) > 0.0 Then
-                txtLitresPerSecPerPerson.Text = (Cases.Item(Caseid).sngMaxVentRate * (Cases.Item(Caseid).PDAHeight * 1000.0 / 3600.0) * Cases.Item(Caseid).sngGainPower(2)).ToString("#0.00")
+            If Cases(Caseid).sngGainPower(2) > 0.0 Then
+                txtLitresPerSecPerPerson.Text = (Cases(Caseid).sngMaxVentRate * (Cases(Caseid).PDAHeight * 1000.0 / 3600.0) * Cases(Caseid).sngGainPower(2)).ToString("#0.00")
             Else
                 txtLitresPerSecPerPerson.Text = "N/A"
             End If
@@ -29,17 +29,17 @@ Partial Public Class frmCaseUC
 
         ' -999 marks an unset value; if any is unset the box shows N/A and sngInfach keeps what
         ' the caller passed.
-        If Cases.Item(Caseid).PDADepth > -999 And Cases.Item(Caseid).PDAHeight > -999 And Cases.Item(Caseid).PDALength > -999 And Cases.Item(Caseid).sngInfiltration > -999 Then
+        If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDAHeight > -999 And Cases(Caseid).PDALength > -999 And Cases(Caseid).sngInfiltration > -999 Then
             Dim sngTotalArea As Single = 0.0
-            Dim sngVol As Single = Cases.Item(Caseid).PDADepth * Cases.Item(Caseid).PDAHeight * Cases.Item(Caseid).PDALength
+            Dim sngVol As Single = Cases(Caseid).PDADepth * Cases(Caseid).PDAHeight * Cases(Caseid).PDALength
             Dim i As Integer
-            For i = 0 To Cases.Item(Caseid).intNumb_Surfaces - 1
-                sngTotalArea += Cases.Item(Caseid).sngAWall(i)
+            For i = 0 To Cases(Caseid).intNumb_Surfaces - 1
+                sngTotalArea += Cases(Caseid).sngAWall(i)
             Next i
             ' Total surface area over volume, divided by 20, e.g. infiltration 10, area 100 and
             ' volume 60 give 10 × 100 / 60 / 20 = 0.83. The result is also handed back through
             ' sngInfach.
-            sngInfach = Cases.Item(Caseid).sngInfiltration * sngTotalArea / sngVol / 20.0
+            sngInfach = Cases(Caseid).sngInfiltration * sngTotalArea / sngVol / 20.0
             txtInfach.Text = sngInfach.ToString("#0.00")
         Else
             txtInfach.Text = "N/A"
@@ -52,7 +52,7 @@ Partial Public Class frmCaseUC
         Dim i As Integer
         Dim j As Integer
         Dim CopyToSurface As Boolean
-        For j = 0 To Cases.Item(Caseid).intNumb_Surfaces - 1
+        For j = 0 To Cases(Caseid).intNumb_Surfaces - 1
             CopyToSurface = False
             ' Tag 1 copies to every surface, 2 only to surfaces with sngIAMEXT = 0, and 3 only to
             ' those with sngIAMEXT = 1. The source surface intSurface is included whenever it
@@ -61,29 +61,29 @@ Partial Public Class frmCaseUC
                 Case 1
                     CopyToSurface = True
                 Case 2
-                    If Cases.Item(Caseid).sngIAMEXT(j) = 0 Then
+                    If Cases(Caseid).sngIAMEXT(j) = 0 Then
                         CopyToSurface = True
                     End If
                 Case 3
-                    If Cases.Item(Caseid).sngIAMEXT(j) = 1 Then
+                    If Cases(Caseid).sngIAMEXT(j) = 1 Then
                         CopyToSurface = True
                     End If
             End Select
 
             If CopyToSurface Then
-                Cases.Item(Caseid).intSurfaceConstruction(j) = Cases.Item(Caseid).intSurfaceConstruction(intSurface)
+                Cases(Caseid).intSurfaceConstruction(j) = Cases(Caseid).intSurfaceConstruction(intSurface)
                 ' The layer count comes from the target surface's own sngIAMEXT value, so surfaces
                 ' given the same construction can end up with different counts.
-                Cases.Item(Caseid).NLAY_in(j) = Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).NoLayers(Cases.Item(Caseid).sngIAMEXT(j))
+                Cases(Caseid).NLAY_in(j) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).NumLayers(Cases(Caseid).sngIAMEXT(j))
                 ' SW_Abs_In of the last layer is a percentage; dividing by 100 gives a fraction,
                 ' e.g. 60 becomes 0.6.
-                Cases.Item(Caseid).sngSWAbsorb(j) = MaterialFile.Fabrics(Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(Cases.Item(Caseid).NLAY_in(j) - 1)).SW_Abs_In / 100.0
-                For i = 1 To Cases.Item(Caseid).NLAY_in(j)
-                    Cases.Item(Caseid).intWallMaterialID(j, i - 1) = Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(i - 1)
+                Cases(Caseid).sngSWAbsorb(j) = MaterialFile.Fabrics(Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(Cases(Caseid).NLAY_in(j) - 1)).SW_Abs_In / 100.0
+                For i = 1 To Cases(Caseid).NLAY_in(j)
+                    Cases(Caseid).intWallMaterialID(j, i - 1) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(i - 1)
                     ' The middle index groups surfaces in fours: surfaces 0 to 3 use 0, 4 to 7 use
                     ' 1, e.g. j = 5 gives Floor(5 / 4) = 1. The last index picks the thickness set
                     ' for the target surface's sngIAMEXT value.
-                    Cases.Item(Caseid).sngThickness(j, i - 1) = Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).Thickness(i - 1, Math.Floor(j / 4), Cases.Item(Caseid).sngIAMEXT(j))
+                    Cases(Caseid).sngThickness(j, i - 1) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).Thickness(i - 1, Math.Floor(j / 4), Cases(Caseid).sngIAMEXT(j))
                 Next i
                 RunAdmitEngine(j)
             End If
@@ -197,9 +197,9 @@ Partial Public Class frmCaseUC
             ' construction.
             If strName = "" Then Exit Sub
             boolNamecheck = True
-            For i = 1 To Cases.Item(Caseid).Constructions.Count
+            For i = 1 To Cases(Caseid).Constructions.Count
                 ' Names are compared without regard to case, so "Wall" and "wall" clash.
-                If StrComp(strName, Cases.Item(Caseid).Constructions(i - 1).Name, CompareMethod.Text) = 0 Then
+                If StrComp(strName, Cases(Caseid).Constructions(i - 1).Name, CompareMethod.Text) = 0 Then
                     MsgBox("This construction data name already exists, please use another", MsgBoxStyle.Critical, "Add Custom")
                     boolNamecheck = False
                     Exit For
@@ -210,10 +210,10 @@ Partial Public Class frmCaseUC
         ' Count - 1 in both.
         comboConstruction.Items.Add("New Construction")
         ' ReDim to an upper bound equal to the old Count grows the array by one slot.
-        ReDim Preserve Cases.Item(Caseid).Constructions(Cases.Item(Caseid).Constructions.Count)
-        Cases.Item(Caseid).Constructions(Cases.Item(Caseid).Constructions.Count - 1) = New ElementData
-        Cases.Item(Caseid).Constructions(Cases.Item(Caseid).Constructions.Count - 1).Name = strName
-        comboConstruction.SelectedIndex = Cases.Item(Caseid).Constructions.Count - 1
+        ReDim Preserve Cases(Caseid).Constructions(Cases(Caseid).Constructions.Count)
+        Cases(Caseid).Constructions(Cases(Caseid).Constructions.Count - 1) = New ElementData
+        Cases(Caseid).Constructions(Cases(Caseid).Constructions.Count - 1).Name = strName
+        comboConstruction.SelectedIndex = Cases(Caseid).Constructions.Count - 1
         ' The item was added with placeholder text; setting Text puts the chosen name in the box.
         comboConstruction.Text = strName
     End Sub
@@ -234,7 +234,7 @@ Partial Public Class frmCaseUC
                 'enable
                 rbLayerConstruction.IsEnabled = True
                 rbUYConstruction.IsEnabled = True
-                If Cases.Item(Caseid).Constructions(intConstruction).IsUYConstruction Then
+                If Cases(Caseid).Constructions(intConstruction).IsUYConstruction Then
                     rbUYConstruction.IsChecked = True
 
                     DGWallMaterialExp.IsEnabled = False
@@ -298,12 +298,12 @@ Partial Public Class frmCaseUC
                 lblHighY.Visibility = Windows.Visibility.Hidden
 
             End If
-            If Cases.Item(Caseid).Constructions(intConstruction).IsInternal Then
+            If Cases(Caseid).Constructions(intConstruction).IsInternal Then
                 rbConstructionInternal.IsChecked = True
             Else
                 rbConstructionExternal.IsChecked = True
             End If
-            If Cases.Item(Caseid).Constructions(intConstruction).IsWall Then
+            If Cases(Caseid).Constructions(intConstruction).IsWall Then
                 rbConstructionWall.IsChecked = True
             Else
                 rbConstructionCeiling.IsChecked = True
@@ -311,14 +311,14 @@ Partial Public Class frmCaseUC
 
             'Load Miscellaneous items
             matDataforDG.Clear()
-            If Cases.Item(Caseid).Constructions(intConstruction).IsUYConstruction Then
-                lblUVAlExp.Text = Cases.Item(Caseid).Constructions(intConstruction).UConstruction.ToString("#0.00")
-                lblYVAlExp.Text = Cases.Item(Caseid).Constructions(intConstruction).YConstruction.ToString("#0.00")
+            If Cases(Caseid).Constructions(intConstruction).IsUYConstruction Then
+                lblUVAlExp.Text = Cases(Caseid).Constructions(intConstruction).UConstruction.ToString("#0.00")
+                lblYVAlExp.Text = Cases(Caseid).Constructions(intConstruction).YConstruction.ToString("#0.00")
                 trackUValueCons.Maximum = 2.5
             Else
                 Dim i As Integer
                 ' With no layers one blank row is shown and all result labels are cleared.
-                If Cases.Item(Caseid).Constructions(intConstruction).NoLayers(0) <= 0 Then
+                If Cases(Caseid).Constructions(intConstruction).NumLayers(0) <= 0 Then
                     'Add blank layer
                     matDataforDG.Add(New matLayer)
                     lblUVAlExp.Text = ""
@@ -333,12 +333,12 @@ Partial Public Class frmCaseUC
                     lblArealHeatCapVALExp.Text = ""
                     lblKVALExp.Text = ""
                 Else
-                    For i = 1 To Cases.Item(Caseid).Constructions(intConstruction).NoLayers(0)
+                    For i = 1 To Cases(Caseid).Constructions(intConstruction).NumLayers(0)
                         ' Layers with a thickness of -999 are unset and left out of the grid.
-                        If Cases.Item(Caseid).Constructions(intConstruction).Thickness(i - 1, 0, 0) > -999 Then
+                        If Cases(Caseid).Constructions(intConstruction).Thickness(i - 1, 0, 0) > -999 Then
                             ' The material ID is used directly as an index into
                             ' MaterialComboExp.ItemsSource, so that list must be ordered by ID.
-                            matDataforDG.Add(New matLayer(CType(MaterialComboExp.ItemsSource(Cases.Item(Caseid).Constructions(intConstruction).ConstrElemID(i - 1)), String), Cases.Item(Caseid).Constructions(intConstruction).Thickness(i - 1, 0, 0)))
+                            matDataforDG.Add(New matLayer(CType(MaterialComboExp.ItemsSource(Cases(Caseid).Constructions(intConstruction).ConstrElemID(i - 1)), String), Cases(Caseid).Constructions(intConstruction).Thickness(i - 1, 0, 0)))
                         End If
 
                     Next i
@@ -359,29 +359,29 @@ Partial Public Class frmCaseUC
             Dim i As Integer
             Dim j As Integer
             If comboSurfaceConstruction.SelectedIndex > -1 Then
-                For j = 0 To Cases.Item(Caseid).Constructions.Count - 1
-                    If Cases.Item(Caseid).Constructions(j).Name = comboSurfaceConstruction.SelectedItem.ToString Then
+                For j = 0 To Cases(Caseid).Constructions.Count - 1
+                    If Cases(Caseid).Constructions(j).Name = comboSurfaceConstruction.SelectedItem.ToString Then
                         Exit For
                     End If
                 Next j
                 'next line is to get passed something going wrong see sss.pda
-                If j = Cases.Item(Caseid).Constructions.Count Then
+                If j = Cases(Caseid).Constructions.Count Then
                     Exit Sub
                 End If
 
-                Cases.Item(Caseid).intSurfaceConstruction(intSurface) = j
+                Cases(Caseid).intSurfaceConstruction(intSurface) = j
                 'shouldn't need this as no effect on optimisation
-                Cases.Item(Caseid).NLAY_in(intSurface) = Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).NoLayers(Cases.Item(Caseid).sngIAMEXT(intSurface))
-                Cases.Item(Caseid).sngSWAbsorb(intSurface) = MaterialFile.Fabrics(Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(Cases.Item(Caseid).NLAY_in(intSurface) - 1)).SW_Abs_In / 100.0
-                For i = 1 To Cases.Item(Caseid).NLAY_in(intSurface)
-                    Cases.Item(Caseid).intWallMaterialID(intSurface, i - 1) = Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(i - 1)
-                    Cases.Item(Caseid).sngThickness(intSurface, i - 1) = Cases.Item(Caseid).Constructions(Cases.Item(Caseid).intSurfaceConstruction(intSurface)).Thickness(i - 1, Math.Floor(intSurface / 4), Cases.Item(Caseid).sngIAMEXT(intSurface))
+                Cases(Caseid).NLAY_in(intSurface) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).NumLayers(Cases(Caseid).sngIAMEXT(intSurface))
+                Cases(Caseid).sngSWAbsorb(intSurface) = MaterialFile.Fabrics(Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(Cases(Caseid).NLAY_in(intSurface) - 1)).SW_Abs_In / 100.0
+                For i = 1 To Cases(Caseid).NLAY_in(intSurface)
+                    Cases(Caseid).intWallMaterialID(intSurface, i - 1) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).ConstrElemID(i - 1)
+                    Cases(Caseid).sngThickness(intSurface, i - 1) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(intSurface)).Thickness(i - 1, Math.Floor(intSurface / 4), Cases(Caseid).sngIAMEXT(intSurface))
                 Next i
                 'Calculate the admittance for the surface
                 RunAdmitEngine(intSurface)
             Else
                 ' -999 marks the surface as having no construction.
-                Cases.Item(Caseid).intSurfaceConstruction(intSurface) = -999
+                Cases(Caseid).intSurfaceConstruction(intSurface) = -999
             End If
             'Constructions updates so check for optimsations
             checkMaterials()
@@ -391,7 +391,7 @@ Partial Public Class frmCaseUC
 
             ' The copy buttons follow the layer count of the current surface; with no layers there
             ' is nothing to copy.
-            If Cases.Item(Caseid).NLAY_in(intSurface) = 0 Then
+            If Cases(Caseid).NLAY_in(intSurface) = 0 Then
                 btnCopyMaterial.IsEnabled = False
                 btnCopyIntMaterial.IsEnabled = False
                 btnCopyExtMaterial.IsEnabled = False
@@ -423,24 +423,24 @@ Partial Public Class frmCaseUC
         OKtoPlotAdmittance = False
 
         ' Nothing to do when the name is unchanged.
-        If comboConstruction.Text = Cases.Item(Caseid).Constructions(intConstruction).Name Then Exit Sub
+        If comboConstruction.Text = Cases(Caseid).Constructions(intConstruction).Name Then Exit Sub
         Dim intCurrentSurfaceConstruction As Integer
         Dim i As Integer
         For i = 0 To comboSurfaceConstruction.Items.Count - 1
-            If Convert.ToString(comboSurfaceConstruction.Items(i)) = Cases.Item(Caseid).Constructions(intConstruction).Name Then
+            If Convert.ToString(comboSurfaceConstruction.Items(i)) = Cases(Caseid).Constructions(intConstruction).Name Then
                 ' Replacing a combo item can clear its selection and fire
                 ' comboSurfaceConstruction_SelectionChanged, which writes -999 for the surface;
                 ' the index saved here is written back after the swap.
-                intCurrentSurfaceConstruction = Cases.Item(Caseid).intSurfaceConstruction(intSurface)
+                intCurrentSurfaceConstruction = Cases(Caseid).intSurfaceConstruction(intSurface)
 
                 comboSurfaceConstruction.Items(i) = comboConstruction.Text
-                Cases.Item(Caseid).intSurfaceConstruction(intSurface) = intCurrentSurfaceConstruction
+                Cases(Caseid).intSurfaceConstruction(intSurface) = intCurrentSurfaceConstruction
                 ' The construction index is used as the combo position, so the surface combo items
                 ' must stay in the same order as Constructions.
                 If intCurrentSurfaceConstruction > -1 Then comboSurfaceConstruction.SelectedIndex = intCurrentSurfaceConstruction
             End If
         Next i
-        Cases.Item(Caseid).Constructions(intConstruction).Name = comboConstruction.Text
+        Cases(Caseid).Constructions(intConstruction).Name = comboConstruction.Text
         comboConstruction.Items(intConstruction) = comboConstruction.Text
         ' Reselecting the same index after replacing its item keeps the selection on the renamed
         ' entry.

@@ -87,8 +87,8 @@ Partial Public Class frmCaseUC
     txtPlantSetPoint.MouseEnter, _
     txtPlantOnExp.MouseEnter, _
     txtPlantOffExp.MouseEnter, _
-    comboPlantTypeExp.MouseLeave, _
-    txtPlantPcgRad.MouseLeave, _
+    comboPlantTypeExp.MouseEnter, _
+    txtPlantPcgRad.MouseEnter, _
     comboConstruction.MouseEnter, _
     cmdNewConstruction.MouseEnter, _
     rbLayerConstruction.MouseEnter, _

@@ -321,7 +321,7 @@ Partial Public Class frmCaseUC
     End Sub
 
     '----------------------------------------------------------------------------------------
-    Private Sub TabControl1_SelectionChanged()
+    Private Sub TabControl1_SelectionChanged() Handles TabControl1.SelectionChanged
         'Changed to sub in order to allow the drawing of plots
         Dim myLoads1(23, 0) As Single
         Dim myLoads2(23, 0) As Single
@@ -360,8 +360,8 @@ Partial Public Class frmCaseUC
                 For i As Integer = 0 To 23
                     ' Divided by 1000 to match the "Gain (kW)" axis. The ventilation rate goes on
                     ' the right axis unchanged, in ac/h.
-                    myLoads1(i, 0) = CASrecord(i).sngCAGain / 1000
-                    myLoads2(i, 0) = CASrecord(i).sngVentRate
+                    myLoads1(i, 0) = Cases(Caseid).sngCAGain(i) / 1000
+                    myLoads2(i, 0) = Cases(Caseid).sngVentRate(i)
                 Next
 
                 'Plot the first graph

@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 Partial Public Class frmCaseUC
     Inherits System.Windows.Controls.UserControl
 
-    Private Sub cmbMonthExp_SelectionChanged()
+    Private Sub cmbMonthExp_SelectionChanged() Handles cmbMonthExp.SelectionChanged
         warn_MonthComboExp.isDone(False)
 
         ' The update is skipped only when the combo has no month past the first and the case has

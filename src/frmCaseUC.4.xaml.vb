@@ -102,6 +102,16 @@ Partial Public Class frmCaseUC
 
         InitializeComponent()
 
+        'the cameras of the 3D view and its compass; the first direction is kept for resetcamera
+        If myPCamera Is Nothing Then
+            myPCamera = AWPerspectiveCamera
+            CompassCamera = compassViewport.Camera
+            compasscamRadius = CType(CompassCamera.Position, System.Windows.Media.Media3D.Vector3D).Length
+            init_camDirnX = myPCamera.LookDirection.X
+            init_camDirnY = myPCamera.LookDirection.Y
+            init_camDirnZ = myPCamera.LookDirection.Z
+        End If
+
         'attach mainViewport_KeyDown handler
         AddHandler myfrmMDI.PreviewKeyUp, New System.Windows.Input.KeyEventHandler(AddressOf mainViewport_KeyDown)
 

@@ -168,7 +168,7 @@ Partial Public Class frmCaseUC
     ''' Puts the camera back on its initial direction. The distance is scaled to the largest
     ''' building dimension divided by 10, and never less than 1.
     ''' </summary>
-    Private Sub btnResetView_Click()
+    Private Sub btnResetView_Click() Handles btnResetView.Click
         Call resetcamera()
 
         maxDim = Math.Max(myPDADepth, myPDAHeight)
@@ -186,6 +186,14 @@ Partial Public Class frmCaseUC
         camP.Y = (-init_camDirnY * Math.Max(1, maxDim / 10))
         camP.Z = (-init_camDirnZ * Math.Max(1, maxDim / 10))
         AWPerspectiveCamera.Position = camP
+    End Sub
+
+    ''' <summary>
+    ''' Turns both cameras back to the direction the 3D view had when the form first loaded.
+    ''' </summary>
+    Private Sub resetcamera()
+        camDirn = New System.Windows.Media.Media3D.Vector3D(init_camDirnX, init_camDirnY, init_camDirnZ)
+        setCamera()
     End Sub
 
 

@@ -6,22 +6,6 @@ Partial Public Class frmCaseUC
     '---------------------Variables---------------------------
     '-----------------------End Variables---------------------
 
-    '------------------GET_GLASS DLL TO MATCH U & G------------
-    <DllImport("Resources\Get_glassdll.dll", SetLastError:=True, ExactSpelling:=True)> _
-    Private Shared Sub GET_GLASS(ByRef VB_Get_glassUVALUE As Single, _
-                                ByRef VB_Get_glassG As Single, _
-                                ByRef VB_Get_glassRsi As Single, _
-                                ByRef VB_Get_glassRso As Single, _
-                                ByRef VB_Get_glassAO As Single, _
-                                ByRef VB_Get_glassPO As Single, _
-                                ByRef VB_Get_glassTOO As Single, _
-                                ByRef VB_Get_glassAI As Single, _
-                                ByRef VB_Get_glassPI As Single, _
-                                ByRef VB_Get_glassTI As Single, _
-                                ByRef VB_Get_glassIERR As System.Int32)
-    End Sub
-    '-----------------------------------
-    '---------------END------------------
 
     ''' <summary>
     ''' Sets fullMatData only when every surface has at least one layer and all its layer

@@ -19,9 +19,12 @@ Partial Public Class frmCaseUC
     Public intConstruction As Integer
     Public Caseid As Integer
     Public ITyp_in As Single
-    Public T_in(), CON_in(), RHO_in(), CP_in(), Res_in() As Single
-    Public IGAP_in() As Long
-    Public RLAY_in() As Single
+    ' AdcalcVB reads layers 1 to 20 of each array.
+    Public T_in(20), CON_in(20), RHO_in(20), CP_in(20), Res_in(20) As Single
+    Public IGAP_in(20) As Long
+    Public RLAY_in(20) As Single
+    ' Upper bound of UpdateAdmittance's result arrays: slot 0 for the UY path, slot 1 for layers.
+    Private Const I_NML As Integer = 1
 
     Public outCmUserSpecifiedDepth As Single
     Public outCm30 As Single
@@ -102,11 +105,11 @@ Partial Public Class frmCaseUC
                         For i = 0 To 1
                             Cases(Caseid).Constructions(intConstruction)(0) = 3
                             Cases(Caseid).Constructions(intConstruction).ConstrElemID(0) = 2 'air for external
-                            Cases(Caseid).Constructions(intConstruction).Thickness(0, i) = -999
+                            Cases(Caseid).Constructions(intConstruction).Thickness(0, i, 0) = -999
                             Cases(Caseid).Constructions(intConstruction).ConstrElemID(1) = 26 'wall fabric for external
-                            Cases(Caseid).Constructions(intConstruction).Thickness(1, i) = -999
+                            Cases(Caseid).Constructions(intConstruction).Thickness(1, i, 0) = -999
                             Cases(Caseid).Constructions(intConstruction).ConstrElemID(2) = 2 'air for external
-                            Cases(Caseid).Constructions(intConstruction).Thickness(2, i) = -999
+                            Cases(Caseid).Constructions(intConstruction).Thickness(2, i, 0) = -999
 
                             Cases(Caseid).Constructions(intConstruction)(1) = 2
                             Cases(Caseid).Constructions(intConstruction).ConstrElemID(0) = 2
@@ -142,7 +145,7 @@ Partial Public Class frmCaseUC
                         ' but still counts toward the layer total.
                         For i = 1 To (Cases(Caseid).Constructions(intConstruction)(Cases(Caseid).sngIAMEXT(0)))
                             If Cases(Caseid).Constructions(intConstruction).ConstrElemID(i - 1) > -1 Then
-                                T_in(i) = Cases(Caseid).Constructions(intConstruction).Thickness(i - 1)
+                                T_in(i) = Cases(Caseid).Constructions(intConstruction).Thickness(i - 1, 0, Cases(Caseid).sngIAMEXT(0))
                                 ' The last two fabrics in the material file get gap flags 1 and 2,
                                 ' and every other fabric gets 0. With 30 fabrics, ID 28 gives 1
                                 ' and ID 29 gives 2.

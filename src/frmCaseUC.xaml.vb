@@ -92,12 +92,11 @@ Partial Public Class frmCaseUC
 
     Private maxDim As Double
     ''' <summary>
-    ''' Declared without New, so this is Nothing until created. MeshGeometry3D is a
-    ''' DependencyObject, whose Equals is sealed to reference equality, so a lookup finds only the
+    ''' MeshGeometry3D is a DependencyObject, whose Equals is sealed to reference equality, so a lookup finds only the
     ''' exact mesh instance that was added, never a clone or frozen copy. Add with a key already
     ''' present throws ArgumentException, while the indexer overwrites the stored value.
     ''' </summary>
-    Private meshes As System.Collections.Generic.Dictionary(Of System.Windows.Media.Media3D.MeshGeometry3D, Int32)
+    Private meshes As New System.Collections.Generic.Dictionary(Of System.Windows.Media.Media3D.MeshGeometry3D, Int32)
 
     Private hittesting As Boolean
 
@@ -158,11 +157,11 @@ Partial Public Class frmCaseUC
 
     'Admittance Test Variables
     ''' <summary>
-    ''' This array is Nothing until ReDim sizes it. GET_GLASS takes a single Integer by reference,
+    ''' One error code for each of the six surfaces. GET_GLASS takes a single Integer by reference,
     ''' so only one element can be passed per call.
     ''' </summary>
-    Public Get_glassIERR() As Integer
-    Public sngDisplayGain() As Single
+    Public Get_glassIERR(5) As Integer
+    Public sngDisplayGain(intGainCategories - 1) As Single
 
     ''' <summary>
     ''' WithEvents lets Handles clauses in this class attach to these controls. Assigning another
@@ -372,7 +371,7 @@ Partial Public Class frmCaseUC
     ''' cannot reach the grid's DataContext. Its list has to be set from code or from a static
     ''' resource.
     ''' </summary>
-    Friend WithEvents MaterialComboExp As Microsoft.Windows.Controls.DataGridComboBoxColumn
+    Friend WithEvents MaterialComboExp As System.Windows.Controls.DataGridComboBoxColumn
     Friend WithEvents lblUVALUnitsExp As System.Windows.Controls.TextBlock
     Friend WithEvents lblYVALUnitsExp As System.Windows.Controls.TextBlock
     Friend WithEvents ExpAdmittance As System.Windows.Controls.Expander

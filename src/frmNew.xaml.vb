@@ -6,7 +6,7 @@ Partial Public Class frmCaseUC
     Inherits System.Windows.Controls.UserControl
 
     Public intSurface As Integer
-    Public matDataforDG As System.Collections.ObjectModel.ObservableCollection(Of matLayer) 'ObservableCollection used for Exposed DataGrid
+    Public matDataforDG As New System.Collections.ObjectModel.ObservableCollection(Of matLayer) 'ObservableCollection used for Exposed DataGrid
 
     Friend WithEvents warn_LatitudeExp As PDA.myCustomControl.warn_tick
     Friend WithEvents trackLatitudeExp As System.Windows.Controls.Slider
@@ -110,7 +110,7 @@ Partial Public Class frmCaseUC
 
     End Sub
 
-    Private Sub DGWallMaterialExp_InitializingNewItem(ByVal sender As Object, ByVal e As Microsoft.Windows.Controls.InitializingNewItemEventArgs)
+    Private Sub DGWallMaterialExp_InitializingNewItem(ByVal sender As Object, ByVal e As System.Windows.Controls.InitializingNewItemEventArgs)
 
     End Sub
 
@@ -493,7 +493,7 @@ Partial Public Class frmCaseUC
                 Else
                     ' The non-SI constants are the SI values divided by about 5.678, e.g. 12.5 /
                     ' 5.678 ≈ 2.201. They are formatted before display.
-                    txtExtHTC.Text = PDACore.modWin32.FormatSF(2.2014793941528707, 4)
+                    txtExtHTC.Text = FormatSF(2.2014793941528707, 4)
 
                 End If
                 txtExtHTC.IsEnabled = False
@@ -502,7 +502,7 @@ Partial Public Class frmCaseUC
                 If MyProject.UnitSystem = "SI" Then
                     txtExtHTC.Text = 16.7
                 Else
-                    txtExtHTC.Text = PDACore.modWin32.FormatSF(2.941176470588235, 4)
+                    txtExtHTC.Text = FormatSF(2.941176470588235, 4)
                 End If
                 txtExtHTC.IsEnabled = False
 
@@ -510,7 +510,7 @@ Partial Public Class frmCaseUC
                 If MyProject.UnitSystem = "SI" Then
                     txtExtHTC.Text = 33.3
                 Else
-                    txtExtHTC.Text = PDACore.modWin32.FormatSF(5.8647411060232475, 4)
+                    txtExtHTC.Text = FormatSF(5.8647411060232475, 4)
 
                 End If
                 txtExtHTC.IsEnabled = False

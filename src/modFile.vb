@@ -259,9 +259,9 @@ Module modFile
             CreateNode(construction_node, "YConstruction", CaseData.Constructions(i).YConstruction)
             ' Only Layers(0) is stored. ReadCase rebuilds Layers(1) from it, or sets fixed counts
             ' for U/Y constructions.
-            CreateNode(construction_node, "NumLayers", CaseData.Constructions(i).Layers(0))
+            CreateNode(construction_node, "NumLayers", CaseData.Constructions(i).NumLayers(0))
 
-            For j = 0 To CaseData.Constructions(i).Layers(0) - 1
+            For j = 0 To CaseData.Constructions(i).NumLayers(0) - 1
                 constr_layer_node = xml_document.CreateElement("Layer" & j)
                 construction_node.AppendChild(constr_layer_node)
 
@@ -564,15 +564,15 @@ Module modFile
             ' U/Y constructions always get 3 and 2 layers, whatever NumLayers says. So their Layer
             ' elements 0 to 2 must exist in the file.
             If CaseVar.Constructions(j).IsUYConstruction = True Then
-                CaseVar.Constructions(j).Layers(0) = 3
-                CaseVar.Constructions(j).Layers(1) = 2
+                CaseVar.Constructions(j).NumLayers(0) = 3
+                CaseVar.Constructions(j).NumLayers(1) = 2
             Else
-                CaseVar.Constructions(j).Layers(0) = GetNodeValue(xml_construction, "NumLayers")
-                CaseVar.Constructions(j).Layers(1) = CaseVar.Constructions(j).Layers(0)
+                CaseVar.Constructions(j).NumLayers(0) = GetNodeValue(xml_construction, "NumLayers")
+                CaseVar.Constructions(j).NumLayers(1) = CaseVar.Constructions(j).NumLayers(0)
             End If
 
 
-            For i = 0 To CaseVar.Constructions(j).Layers(0) - 1
+            For i = 0 To CaseVar.Constructions(j).NumLayers(0) - 1
                 a_node = xml_construction.SelectSingleNode("Layer" & i)
 
                 CaseVar.Constructions(j).ConstrElemID(i) = GetNodeValue(a_node, "ConstElemID")

@@ -22,6 +22,9 @@ Module modGlobals
     Public extColor As Color = Color.FromRgb(CByte(170), CByte(170), CByte(170))
     Public inColor As Color = Color.FromRgb(CByte(0), CByte(0), CByte(0))
 
+    'marks a value that has not been entered
+    Public Const NoValueI As Integer = -999
+
     Public Const MODULE_COLOR_HIGHLIGHT As Integer = &HF5F5F5
     Public Const OPAQUE_ELEMENT_COLOR As Integer = &H64B446
     Public Const OPAQUE_ELEMENT_COLOR_HIGHLIGHT As Integer = &HC8E6B4

@@ -96,6 +96,7 @@ Module modUnits
             Dim i As Int32
             For i = 0 To NumOfCases - 1
                 If Cases(i).CaseFormShow Then
+                    frmCases(i).tbMaxDryBulbExpUnits.Text = SI_temp
                 End If
             Next
         End If
@@ -105,6 +106,7 @@ Module modUnits
             Dim i As Int32
             For i = 0 To NumOfCases - 1
                 If Cases(i).CaseFormShow Then
+                    frmCases(i).tbMaxDryBulbExpUnits.Text = IP_temp
                 End If
             Next
         End If

@@ -17,7 +17,7 @@ Partial Public Class frmProjectUC
         txtReference.Text = MyProject.ProjectReference
         txtCreatedDate.Text = MyProject.CreatedDate
         txtJobNumber.Text = MyProject.JobNumber
-        txtLANNONORProject.Text = MyProject.LANNONORProject
+        txtLANNONORProject.Text = MyProject.PDAProject
         txtClient.Text = MyProject.Client
         txtDescription.Text = MyProject.Description
     End Sub
@@ -35,7 +35,7 @@ Partial Public Class frmProjectUC
     End Sub
 
     Private Sub txtLANNONORProject_TextChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.TextChangedEventArgs) Handles txtLANNONORProject.TextChanged
-        MyProject.LANNONORProject = txtLANNONORProject.Text
+        MyProject.PDAProject = txtLANNONORProject.Text
     End Sub
 
 
