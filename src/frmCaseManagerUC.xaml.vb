@@ -57,7 +57,7 @@ Partial Public Class frmCaseManagerUC
                 indexes(i) = i4
                 caseNames(i) = Cases(i4).CaseName
             Next i
-            Array.Sort(indexes)
+            Array.Sort(indexes, caseNames)
             ' Indexes are taken from highest to lowest, so a removal that shifts later cases down
             ' cannot move a case still waiting to be removed.
             For i = 0 To indexes.Count - 1

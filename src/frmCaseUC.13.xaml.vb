@@ -468,10 +468,8 @@ Partial Public Class frmCaseUC
 
                 Cases(Caseid).NLAY_in(k) = Cases(Caseid).Constructions(Cases(Caseid).intSurfaceConstruction(k))(Cases(Caseid).sngIAMEXT(k))
 
-                ' This test reads the edited construction, not the surface's own. Whether a
-                ' surface is rebuilt therefore depends on the edited construction's entry at this
-                ' surface's sngIAMEXT.
-                If Cases(Caseid).Constructions(intConstruction)(Cases(Caseid).sngIAMEXT(k)) > 0 Then
+                ' With no layers, the material arrays and the engine run are left untouched.
+                If Cases(Caseid).NLAY_in(k) > 0 Then
 
                     ' Shortwave absorptance comes from the innermost layer and is stored as a
                     ' percentage, so 65 becomes 0.65.

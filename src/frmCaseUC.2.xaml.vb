@@ -213,8 +213,9 @@ Partial Public Class frmCaseUC
         Else : txtBlindLevelExp.Text = ""
         End If
 
-        ' Names are appended without clearing first, so both combos must be empty when this runs
-        ' or each call adds the names again.
+        ' The lists are rebuilt, since FillValues runs again when the units change.
+        comboConstruction.Items.Clear()
+        comboSurfaceConstruction.Items.Clear()
         For j As Integer = 0 To Cases(Caseid).Constructions.Count - 1
             comboConstruction.Items.Add(Cases(Caseid).Constructions(j).Name)
             comboSurfaceConstruction.Items.Add(Cases(Caseid).Constructions(j).Name)

@@ -557,11 +557,9 @@ Module modGlobals
 
         'remove case pointer
         For counter = Caseid To NumOfCases - 2
+            frmCases(counter) = frmCases(counter + 1)
             If frmCases(counter) IsNot Nothing Then
-                frmCases(counter) = frmCases(counter + 1)
-                If frmCases(counter) IsNot Nothing Then
-                    frmCases(counter).Caseid = counter + 1
-                End If
+                frmCases(counter).Caseid = counter
             End If
             Cases(counter) = Cases(counter + 1)
         Next counter
