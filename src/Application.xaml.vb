@@ -3,6 +3,17 @@ Imports System.Windows
 Partial Public Class Application
     Inherits System.Windows.Application
 
+    ''' <summary>
+    ''' The window shown is myfrmMDI, the one every screen reaches. ResetData loads the databases
+    ''' and sets the CSV names. Closing that window ends the program, even while the About and
+    ''' materials windows are only hidden.
+    ''' </summary>
+    Private Sub Application_Startup(ByVal sender As Object, ByVal e As StartupEventArgs) Handles Me.Startup
+        ResetData()
+        MainWindow = myfrmMDI
+        myfrmMDI.Show()
+    End Sub
+
 End Class
 
 Public Class BlindData

@@ -20,11 +20,8 @@ Partial Public Class frmCaseUC
     ''' </summary>
     Private wallthick As Double
 
-    Friend WithEvents txtPDAOrientationExp As System.Windows.Controls.TextBox
 
-    Friend WithEvents mainViewport As System.Windows.Controls.Viewport3D
 
-    Friend WithEvents compassViewport As System.Windows.Controls.Viewport3D
 
 #Region "drawing functions"
     ''' <summary>

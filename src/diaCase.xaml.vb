@@ -4,26 +4,6 @@ Imports System.Windows.Media.Media3D
 Partial Public Class frmCaseUC
     Inherits System.Windows.Controls.UserControl
 
-    Friend WithEvents comboSurfaceConstruction As System.Windows.Controls.ComboBox
-    Friend WithEvents warn_PlantType As PDA.myCustomControl.warn_tick
-    Friend WithEvents comboPlantTypeExp As System.Windows.Controls.ComboBox
-    Friend WithEvents warn_PlantPcgRad As PDA.myCustomControl.warn_tick
-    Friend WithEvents trackPlantPcgRad As System.Windows.Controls.Slider
-    Friend WithEvents txtPlantPcgRad As System.Windows.Controls.TextBox
-    Friend WithEvents DGWallMaterialExp As System.Windows.Controls.DataGrid
-    Friend WithEvents cmdMatdB As System.Windows.Controls.Button
-    Friend WithEvents lblLowU As System.Windows.Controls.TextBlock
-    Friend WithEvents lblHighU As System.Windows.Controls.TextBlock
-    Friend WithEvents stackUValueScale As System.Windows.Controls.StackPanel
-    Friend WithEvents lblLowY As System.Windows.Controls.TextBlock
-    Friend WithEvents lblHighY As System.Windows.Controls.TextBlock
-    Friend WithEvents stackYValueScale As System.Windows.Controls.StackPanel
-    Friend WithEvents rotY As System.Windows.Media.Media3D.AxisAngleRotation3D
-    Friend WithEvents rotX As System.Windows.Media.Media3D.AxisAngleRotation3D
-    Friend WithEvents CompassrotY As System.Windows.Media.Media3D.AxisAngleRotation3D
-    Friend WithEvents CompassrotX As System.Windows.Media.Media3D.AxisAngleRotation3D
-    Friend WithEvents sliY As System.Windows.Controls.Slider
-    Friend WithEvents sliX As System.Windows.Controls.Slider
 
     Private Sub comboPlantTypeExp_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles comboPlantTypeExp.SelectionChanged
         Cases(Caseid).intPlantType = comboPlantTypeExp.SelectedIndex

@@ -37,25 +37,6 @@ Partial Public Class frmCaseUC
 #End Region 'Public Declarations
 
 #Region "Controls"
-    Friend WithEvents cmbClimateDataExp As System.Windows.Controls.ComboBox
-    Friend WithEvents cmbMonthExp As System.Windows.Controls.ComboBox
-    Friend WithEvents comboConstruction As System.Windows.Controls.ComboBox
-    Friend WithEvents lblUVAlExp As System.Windows.Controls.TextBox
-    Friend WithEvents trackUValueCons As System.Windows.Controls.Slider
-    Friend WithEvents validConstructionUY As System.Windows.Controls.TextBlock
-    Friend WithEvents lblYVAlExp As System.Windows.Controls.TextBox
-    Friend WithEvents trackYValueCons As System.Windows.Controls.Slider
-    Friend WithEvents rbConstructionExternal As System.Windows.Controls.RadioButton
-    Friend WithEvents rbConstructionWall As System.Windows.Controls.RadioButton
-    Friend WithEvents lblLagYVAlExp As System.Windows.Controls.TextBox
-    Friend WithEvents lblDFactVAlExp As System.Windows.Controls.TextBox
-    Friend WithEvents lblLagdfactVAlExp As System.Windows.Controls.TextBox
-    Friend WithEvents lblSFVAlExp As System.Windows.Controls.TextBox
-    Friend WithEvents lblSFLagVAlExp As System.Windows.Controls.TextBox
-    Friend WithEvents lblArealHeatCapVALExp As System.Windows.Controls.TextBox
-    Friend WithEvents lblKVALExp As System.Windows.Controls.TextBox
-    Friend WithEvents warn_Turbidity As PDA.myCustomControl.warn_tick
-    Friend WithEvents cmbTurbidityExp As System.Windows.Controls.ComboBox
 #End Region
 
 #Region "Procedures and functions"

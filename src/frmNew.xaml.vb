@@ -8,55 +8,6 @@ Partial Public Class frmCaseUC
     Public intSurface As Integer
     Public matDataforDG As New System.Collections.ObjectModel.ObservableCollection(Of matLayer) 'ObservableCollection used for Exposed DataGrid
 
-    Friend WithEvents warn_LatitudeExp As PDA.myCustomControl.warn_tick
-    Friend WithEvents trackLatitudeExp As System.Windows.Controls.Slider
-    Friend WithEvents txtLatitudeExp As System.Windows.Controls.TextBox
-    Friend WithEvents warn_AltitudeExp As PDA.myCustomControl.warn_tick
-    Friend WithEvents txtAltitudeExp As System.Windows.Controls.TextBox
-    Friend WithEvents ExpWindow As System.Windows.Controls.Expander
-    Friend WithEvents txtWindowLengthExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollWindowLengthExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtWindowHeightExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollWindowHeightExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtWindowMultiplier As System.Windows.Controls.TextBox
-    Friend WithEvents scrollWindowMulitplier As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents warn_GlazingExp As PDA.myCustomControl.warn_tick
-    Friend WithEvents comboGlazingTypeExp As System.Windows.Controls.ComboBox
-    Friend WithEvents txtLeftFinDepthExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollLeftFinDepthExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtLeftFinDistExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollLeftFinDistExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtRightFinDepthExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollRightFinDepthExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtRightFinDistExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollRightFinDistExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtOverhangDepthExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollOverhangDepthExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtOverhangDistExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollOverhangDistExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtSillDepthExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollSillDepthExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents txtSillDistExp As System.Windows.Controls.TextBox
-    Friend WithEvents scrollSillDistExp As System.Windows.Controls.Primitives.ScrollBar
-    Friend WithEvents cmbBlindExp As System.Windows.Controls.ComboBox
-    Friend WithEvents warn_GroundReflectanceExp As PDA.myCustomControl.warn_tick
-    Friend WithEvents txtGroundReflectanceExp As System.Windows.Controls.TextBox
-    Friend WithEvents warn_PcgRad As PDA.myCustomControl.warn_tick
-    Friend WithEvents trackPcgRad As System.Windows.Controls.Slider
-    Friend WithEvents cmbExposure As System.Windows.Controls.ComboBox
-    Friend WithEvents txtExtHTC As System.Windows.Controls.TextBox
-    Friend WithEvents lblWindowLength As System.Windows.Controls.TextBlock
-    Friend WithEvents lblWindowLengthUnits As System.Windows.Controls.TextBlock
-    Friend WithEvents lblWindowHeight As System.Windows.Controls.TextBlock
-    Friend WithEvents lblWindowHeightUnits As System.Windows.Controls.TextBlock
-    Friend WithEvents lblGlazingType As System.Windows.Controls.TextBlock
-    Friend WithEvents lblShdDepth As System.Windows.Controls.TextBlock
-    Friend WithEvents lblShdDist As System.Windows.Controls.TextBlock
-    Friend WithEvents lblLeftFin As System.Windows.Controls.TextBlock
-    Friend WithEvents lblRightFin As System.Windows.Controls.TextBlock
-    Friend WithEvents lblOverhang As System.Windows.Controls.TextBlock
-    Friend WithEvents lblSill As System.Windows.Controls.TextBlock
-    Friend WithEvents myContextMenu As System.Windows.Controls.ContextMenu
 
     ''' <summary>
     ''' Copies the wall-layer grid into the stored construction. Passing -999 (the default) means

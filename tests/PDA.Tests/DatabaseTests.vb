@@ -15,18 +15,18 @@ Public Class DatabaseTests
     <Fact>
     Public Sub ShippedMaterials_HoldTheMaterialsThatModGlobalsNamesAtTheirIDs()
         Dim db = LoadShippedMaterials()
-        ' IDs as modGlobals names them (intAircrete460 = 0 ... intCavityFoil = 56).
+        ' modGlobals' constants are the positions of the materials they name.
         Dim named As New Dictionary(Of Integer, String) From {
-            {0, "Aircrete block, 460 kg/m3"}, {1, "Aircrete block, 600 kg/m3"},
-            {2, "Concrete block, dense aggregate"}, {3, "Concrete block, lightweight aggregate"},
-            {8, "Concrete, cast in situ"}, {10, "Carpet with underlay"}, {11, "Ceramic floor tiles"},
-            {13, "Sand and cement screed"}, {19, "Expanded polystyrene (EPS) board"},
-            {21, "Extruded polystyrene (XPS) board"}, {26, "Mineral wool batt"}, {27, "Phenolic foam board"},
-            {28, "Polyisocyanurate (PIR) board"}, {30, "Brick, outer leaf (exposed)"},
-            {31, "Brick, inner leaf (protected)"}, {37, "Steel, structural"}, {45, "Timber studwork, softwood"},
-            {46, "External render, cement and sand"}, {47, "Gypsum plaster, dense"},
-            {48, "Gypsum plaster, lightweight"}, {49, "Plasterboard"}, {50, "Chipboard (particleboard)"},
-            {53, "Plywood"}, {55, "Air cavity, unventilated, unlined"}, {56, "Air cavity, unventilated, foil-lined"}}
+            {intAircrete460, "Aircrete block, 460 kg/m3"}, {intAircrete600, "Aircrete block, 600 kg/m3"},
+            {intConcrete, "Concrete block, dense aggregate"}, {intConcreteLightAgg, "Concrete block, lightweight aggregate"},
+            {intConcreteInSitu, "Concrete, cast in situ"}, {intCarpet, "Carpet with underlay"}, {intTiles, "Ceramic floor tiles"},
+            {intScreed, "Sand and cement screed"}, {intExpPolystyrene, "Expanded polystyrene (EPS) board"},
+            {intExtPolystyrene, "Extruded polystyrene (XPS) board"}, {intMineralWool, "Mineral wool batt"}, {intPhenolic, "Phenolic foam board"},
+            {intPIRBoard, "Polyisocyanurate (PIR) board"}, {intBrickExp, "Brick, outer leaf (exposed)"},
+            {intBrickProt, "Brick, inner leaf (protected)"}, {intStructuralSteel, "Steel, structural"}, {intTimberStud, "Timber studwork, softwood"},
+            {intExtRender, "External render, cement and sand"}, {intPlaster, "Gypsum plaster, dense"},
+            {intPlasterLight, "Gypsum plaster, lightweight"}, {intPlasterboard, "Plasterboard"}, {intChipboard, "Chipboard (particleboard)"},
+            {intPlywood, "Plywood"}, {intCavityUnlined, "Air cavity, unventilated, unlined"}, {intCavityFoil, "Air cavity, unventilated, foil-lined"}}
         For Each pair In named
             Assert.Equal(pair.Value, db.Fabrics(pair.Key).Description)
         Next
