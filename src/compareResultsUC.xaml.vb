@@ -13,11 +13,11 @@ Partial Public Class compareResultsUC
     Private caseColors() As Color = New Color() {Colors.Blue, Colors.Red, Colors.Green, Colors.DarkOrange}
 
     Private Sub UserControl_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim i, k, g, n As Integer
+        Dim i, k, g As Integer
         Dim drawn As New List(Of Integer)
         Dim minV As Double = Double.MaxValue
         Dim maxV As Double = Double.MinValue
-        Dim stepV, magnitude, residual, y As Double
+        Dim y As Double
         Dim sYAxisLabel As String = "Temperature (°C)"
 
         cnvCompare.Children.Clear()
@@ -49,31 +49,15 @@ Partial Public Class compareResultsUC
         Dim pw As Integer = CInt(Math.Floor(cnvCompare.ActualWidth)) - ox - 20
         Dim ph As Integer = oy - top
 
-        ' Scale: about five grid steps of 1, 2 or 5 times a power of ten.
+        ' Five grid steps between the lowest and highest values; flat data gets a range of 2.
         If maxV = minV Then
             minV -= 1
             maxV += 1
         End If
-        stepV = (maxV - minV) / 5
-        magnitude = Math.Pow(10, Math.Floor(Math.Log10(stepV)))
-        residual = stepV / magnitude
-        If residual > 5 Then
-            stepV = 10 * magnitude
-        ElseIf residual > 2 Then
-            stepV = 5 * magnitude
-        ElseIf residual > 1 Then
-            stepV = 2 * magnitude
-        Else
-            stepV = magnitude
-        End If
-        minV = stepV * Math.Floor(minV / stepV)
-        maxV = stepV * Math.Ceiling(maxV / stepV)
-        n = CInt((maxV - minV) / stepV)
-
-        For g = 0 To n
-            y = oy - g * ph / n
+        For g = 0 To 5
+            y = oy - g * ph / 5
             Call drawline(cnvCompare, ox, y, ox + pw, y, Colors.LightGray, 1)
-            Call addsometext(cnvCompare, CStr(Math.Round(minV + g * stepV, 6)), cnvCompare.ActualWidth - ox + 5, y - 8, Colors.Black, 2)
+            Call addsometext(cnvCompare, FormatSF(minV + g * (maxV - minV) / 5, 3), cnvCompare.ActualWidth - ox + 5, y - 8, Colors.Black, 2)
         Next
         For g = 1 To 24
             Call drawline(cnvCompare, ox + g * pw / 24, oy, ox + g * pw / 24, top, Colors.LightGray, 1)
