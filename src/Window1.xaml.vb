@@ -92,11 +92,22 @@ Partial Public Class Window1
     End Sub
 
     Private Sub mnuMatDB_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+        ShowMaterialsDB()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the materials database owned by this window, from the menu or a case form's button.
+    ''' </summary>
+    Public Sub ShowMaterialsDB()
         If myfrmMatDB.IsVisible Then
             myfrmMatDB.Activate()
+            myfrmMatDB.Owner = Me
         Else
-            ' Centred on this window, as the case form's button shows it.
+            ' A maximized window reports its restored Top and Left, so centring uses its actual
+            ' size from an origin of 0.
             If WindowState = WindowState.Maximized Then
+                ' Math.Max stops the database window from opening above or left of the screen edge
+                ' when it is larger than the main window.
                 myfrmMatDB.Top = Math.Max(0, (ActualHeight / 2) - (myfrmMatDB.Height / 2))
                 myfrmMatDB.Left = Math.Max(0, (ActualWidth / 2) - (myfrmMatDB.Width / 2))
             Else

@@ -212,24 +212,7 @@ SkipCalc:
     End Sub
 
     Private Sub cmdMatdB_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles cmdMatdB.Click
-        If myfrmMatDB.IsVisible Then
-            myfrmMatDB.Activate()
-            myfrmMatDB.Owner = myfrmMDI
-        Else
-            ' A maximized window reports its restored Top and Left, so centring uses its actual
-            ' size from an origin of 0.
-            If myfrmMDI.WindowState = WindowState.Maximized Then
-                ' Math.Max stops the database window from opening above or left of the screen edge
-                ' when it is larger than the main window.
-                myfrmMatDB.Top = Math.Max(0, (myfrmMDI.ActualHeight / 2) - (myfrmMatDB.Height / 2))
-                myfrmMatDB.Left = Math.Max(0, (myfrmMDI.ActualWidth / 2) - (myfrmMatDB.Width / 2))
-            Else
-                myfrmMatDB.Top = Math.Max(0, (myfrmMDI.Top + (myfrmMDI.Height / 2)) - (myfrmMatDB.Height / 2))
-                myfrmMatDB.Left = Math.Max(0, (myfrmMDI.Left + (myfrmMDI.Width / 2)) - (myfrmMatDB.Width / 2))
-            End If
-            myfrmMatDB.Owner = myfrmMDI
-            myfrmMatDB.Show()
-        End If
+        myfrmMDI.ShowMaterialsDB()
     End Sub
 
 
