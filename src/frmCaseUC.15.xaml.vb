@@ -422,8 +422,8 @@ Partial Public Class frmCaseUC
         'change the name if it has been changed and update surfaces
         OKtoPlotAdmittance = False
 
-        ' Nothing to do when the name is unchanged.
-        If comboConstruction.Text = Cases(Caseid).Constructions(intConstruction).Name Then Exit Sub
+        ' Nothing to do when no construction is chosen or the name is unchanged.
+        If intConstruction < 0 OrElse comboConstruction.Text = Cases(Caseid).Constructions(intConstruction).Name Then Exit Sub
         Dim intCurrentSurfaceConstruction As Integer
         Dim i As Integer
         For i = 0 To comboSurfaceConstruction.Items.Count - 1

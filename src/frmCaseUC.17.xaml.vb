@@ -11,8 +11,7 @@ Partial Public Class frmCaseUC
     ''' <summary>
     ''' One handler serves every listed control, and the hint is chosen by the sender's x:Name
     ''' string further down, so renaming a control in XAML silently drops its hint without any
-    ''' compile error. Two of the plant controls are wired to MouseLeave rather than MouseEnter, so
-    ''' their hints appear when the pointer leaves them.
+    ''' compile error.
     ''' </summary>
     Private Sub UpdateStatusBar(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _
     rbModeTemp.MouseEnter, _

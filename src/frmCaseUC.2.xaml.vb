@@ -213,13 +213,14 @@ Partial Public Class frmCaseUC
         Else : txtBlindLevelExp.Text = ""
         End If
 
-        ' The lists are rebuilt, since FillValues runs again when the units change.
-        comboConstruction.Items.Clear()
-        comboSurfaceConstruction.Items.Clear()
-        For j As Integer = 0 To Cases(Caseid).Constructions.Count - 1
-            comboConstruction.Items.Add(Cases(Caseid).Constructions(j).Name)
-            comboSurfaceConstruction.Items.Add(Cases(Caseid).Constructions(j).Name)
-        Next
+        ' The lists are filled once; a units switch runs FillValues again and leaves them, and
+        ' their selections, as they are.
+        If comboConstruction.Items.Count = 0 Then
+            For j As Integer = 0 To Cases(Caseid).Constructions.Count - 1
+                comboConstruction.Items.Add(Cases(Caseid).Constructions(j).Name)
+                comboSurfaceConstruction.Items.Add(Cases(Caseid).Constructions(j).Name)
+            Next
+        End If
 
     End Sub
 

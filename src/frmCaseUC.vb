@@ -16,7 +16,8 @@ Partial Public Class frmCaseUC
 
     Public boolCaseFormLoaded As Boolean
 
-    Public intConstruction As Integer
+    ' -1 while no construction is chosen on the Constructions tab.
+    Public intConstruction As Integer = -1
     Public Caseid As Integer
     Public ITyp_in As Single
     ' AdcalcVB reads layers 1 to 20 of each array.
