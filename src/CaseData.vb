@@ -140,7 +140,7 @@ Public Class CaseData
     Public Iterations As Integer 'number of years (max 10) over which the model is run
     'pressure          
     Public ReferenceFlowRate As Single 'Reference flow rate (l/sm) required to obtain a 1 Pa pressure drop across the length of the cavity (usually found using fan tests)
-    Public PressureLossFactor As Integer 'Pressure loss factor across the whole facade to correctly accounted for pressure drops across roofs, louvres, bulkheads and at junctions (default value is 1.9)
+    Public PressureLossFactor As Single 'Pressure loss factor across the whole facade to correctly accounted for pressure drops across roofs, louvres, bulkheads and at junctions (default value is 1.9)
 
     Private PressureCoeffDiffArray(23) As Single
     Public Function PressureCoeffDiff(ByVal ID As Integer) As Single
@@ -298,6 +298,7 @@ Public Class CaseData
         intVent = CpyCase.intVent
 
         For i = 0 To 23
+            sngTAO(i) = CpyCase.sngTAO(i)
             sngVentRate(i) = CpyCase.sngVentRate(i)
             sngCAGain(i) = CpyCase.sngCAGain(i)
         Next
@@ -407,9 +408,15 @@ Public Class CaseData
             ' constructions already copied in this loop.
             ReDim Preserve Constructions(Constructions.Count)
             Constructions(intNoDefaultConstructions + i) = New ElementData
+            ' The new ElementData takes a copy of every field, so the two cases share no
+            ' construction and an edit in one leaves the other as it was.
             With Constructions(intNoDefaultConstructions + i)
-                ' This assignment replaces the ElementData created on the line above.
-                Constructions(intNoDefaultConstructions + i) = CpyCase.Constructions(intNoDefaultConstructions + i)
+                .CopyFrom(CpyCase.Constructions(intNoDefaultConstructions + i))
+                .IsUYConstruction = CpyCase.Constructions(intNoDefaultConstructions + i).IsUYConstruction
+                .UConstruction = CpyCase.Constructions(intNoDefaultConstructions + i).UConstruction
+                .YConstruction = CpyCase.Constructions(intNoDefaultConstructions + i).YConstruction
+                .IsInternal = CpyCase.Constructions(intNoDefaultConstructions + i).IsInternal
+                .IsWall = CpyCase.Constructions(intNoDefaultConstructions + i).IsWall
             End With
         Next
 
@@ -632,8 +639,13 @@ Public Class CaseData
         xDoc = New XmlDocument
         ' With no resolver, external DTDs and entities referenced by the file are not fetched.
         xDoc.XmlResolver = Nothing
-        ' The path is relative to the application folder, not the current working directory.
-        xDoc.Load(System.AppDomain.CurrentDomain.BaseDirectory & "Databases\Default_Case.xml")
+        ' The path is relative to the application folder, not the current working directory. A
+        ' missing or malformed file leaves xDoc as Nothing, which the message below reports.
+        Try
+            xDoc.Load(System.AppDomain.CurrentDomain.BaseDirectory & "Databases\Default_Case.xml")
+        Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is XmlException
+            xDoc = Nothing
+        End Try
         If xDoc Is Nothing Then
             MsgBox("Error - incorrect file name", MsgBoxStyle.Critical, "File Open Error")
             Exit Sub

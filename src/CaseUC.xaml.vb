@@ -390,7 +390,7 @@ Partial Public Class frmCaseUC
         ps0 = vlocal1
         ps1 = (pointB - pointA) + vlocal1
 
-        For i As Integer = 0 To nsides
+        For i As Integer = 0 To nsides - 1
             psnew1 = ps1 * mx
 
             psnew0 = ps0 * mx
@@ -461,7 +461,7 @@ Partial Public Class frmCaseUC
         psbase = base - tip
         ps1 = (base - tip) + vlocal1
 
-        For i As Integer = 0 To nsides
+        For i As Integer = 0 To nsides - 1
             'links to the rotation matrix
             psnew1 = ps1 * mx
 

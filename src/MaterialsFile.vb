@@ -155,6 +155,7 @@ Public Class MaterialsFile
 
             Next
 
+            Return True
         End If
 
     End Function

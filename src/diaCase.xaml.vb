@@ -421,8 +421,8 @@ Partial Public Class frmCaseUC
                         Exit For
                     End If
                 Next
-                ' Reaching 50 passes counts as no convergence.
-                If J >= 50 Then
+                ' Running through all 50 passes without converging leaves J at 51.
+                If J > 50 Then
                     IERR = 2
                 End If
                 ' A thickness of -1 on layer 0 marks this TT/LLAY combination as unsolved. It is

@@ -45,15 +45,13 @@ Partial Public Class frmCaseManagerUC
         Else
             'indexes stores all selected indexes
             ReDim caseNames(lstCases.SelectedItems.Count - 1)
-            Dim item As ListBoxItem
             Dim i4 As Integer
             ReDim indexes(lstCases.SelectedItems.Count - 1)
             For i = 0 To (lstCases.SelectedItems.Count - 1)
-                ' SelectedItems holds the display strings, so each one is mapped back through its
-                ' container to its list position, which equals its index in Cases because
-                ' RefreshList inserts row i for case i.
-                item = lstCases.ItemContainerGenerator.ContainerFromItem(lstCases.SelectedItems(i))
-                i4 = lstCases.ItemContainerGenerator.IndexFromContainer(item)
+                ' Each row is its own ListBoxItem, so its list position is found by reference even
+                ' when it is scrolled out of view or shows the same text as another. That position
+                ' equals its index in Cases because RefreshList inserts row i for case i.
+                i4 = lstCases.Items.IndexOf(lstCases.SelectedItems(i))
                 indexes(i) = i4
                 caseNames(i) = Cases(i4).CaseName
             Next i
@@ -96,9 +94,9 @@ Partial Public Class frmCaseManagerUC
         For i = 0 To (NumOfCases - 1)
             If Cases(i).CaseFormShow Then
                 ' The leading "* " marks the case whose form is currently shown.
-                lstCases.Items.Insert(i, "* " & Cases(i).CaseName & "  (" & Cases(i).CaseDate & ")")
+                lstCases.Items.Insert(i, New ListBoxItem With {.Content = "* " & Cases(i).CaseName & "  (" & Cases(i).CaseDate & ")"})
             Else
-                lstCases.Items.Insert(i, Cases(i).CaseName & "  (" & Cases(i).CaseDate & ")")
+                lstCases.Items.Insert(i, New ListBoxItem With {.Content = Cases(i).CaseName & "  (" & Cases(i).CaseDate & ")"})
             End If
         Next i
         lstCases.SelectedIndex = savedindex
@@ -159,12 +157,10 @@ Partial Public Class frmCaseManagerUC
         myfrmMDI.Canvas3.Children.Clear()
 
         Dim selectedIndexes(lstCases.SelectedItems.Count - 1) As Integer
-        Dim item As ListBoxItem
         Dim or_index As Integer
         For i = 0 To lstCases.SelectedItems.Count - 1
-            item = lstCases.ItemContainerGenerator.ContainerFromItem(lstCases.SelectedItems(i))
-            ' Same container-to-index mapping as in delete, so each entry is an index into Cases.
-            or_index = lstCases.ItemContainerGenerator.IndexFromContainer(item)
+            ' Same row-to-index mapping as in delete, so each entry is an index into Cases.
+            or_index = lstCases.Items.IndexOf(lstCases.SelectedItems(i))
             selectedIndexes(i) = or_index
         Next i
 

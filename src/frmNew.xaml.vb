@@ -26,13 +26,14 @@ Partial Public Class frmCaseUC
         ' e - a is the next free layer slot. Example: with three rows where row 1 has zero
         ' thickness, row 0 goes to slot 0 and row 2 goes to slot 1, and both counters end at 2.
         If i_con > -1 AndAlso Not Cases(Caseid).Constructions(i_con).IsUYConstruction Then
-            Dim c As Integer = -1
             ' Elements 0 and 1 hold layer counts. They are zeroed here and then counted up once
             ' per accepted row, so they always equal the number of packed layers.
             Cases(Caseid).Constructions(i_con)(0) = 0
             Cases(Caseid).Constructions(i_con)(1) = 0
 
             For e As Integer = 0 To matDataforDG.Count - 1
+                ' c starts unmatched on every row, so a row keeps no fabric from the row before.
+                Dim c As Integer = -1
                 For i As Integer = 1 To MaterialFile.NumOfFabrics()
                     ' Binary StrComp makes this an exact, case-sensitive match against the fabric
                     ' description. c is the zero-based fabric index.

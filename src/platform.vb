@@ -108,15 +108,16 @@ Public Class RunFacadeData
 
     Public Function ModuleData(ByVal ModuleID As Integer) As RunModuleData
 
-        ' The count is reset from NumOfModules_Public on every call, not kept from earlier calls.
-        NumOfModules = NumOfModules_Public
+        ' The count grows to NumOfModules_Public and never shrinks, so module results kept by an
+        ' earlier call survive.
+        NumOfModules = Math.Max(NumOfModules, NumOfModules_Public)
         ' Preserve keeps existing module results. For example, a count of 3 gives slots 0 to 2. A
         ' count of 0 gives an empty array.
         ReDim Preserve ModulesArray(0 To NumOfModules - 1)
 
-        If ModuleID > NumOfModules Then
+        If ModuleID >= NumOfModules Then
             ReDim Preserve ModulesArray(0 To ModuleID)
-            NumOfModules = ModuleID
+            NumOfModules = ModuleID + 1
         End If
 
         ' Only empty slots get a new RunModuleData, so results written earlier survive repeated

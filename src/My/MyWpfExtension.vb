@@ -90,7 +90,12 @@ Namespace My
                         s_WindowBeingCreated = New Global.System.Collections.Hashtable
                     End If
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return New T()
+                    ' The type leaves the table once built, so a disposed window can be made again.
+                    Try
+                        Return New T()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return Instance
                 End If

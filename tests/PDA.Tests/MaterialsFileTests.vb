@@ -18,7 +18,8 @@ Public Class MaterialsFileTests
                           MaterialXml("Plaster", "0.5") & "</Fabrics></PellenexETAMaterialData>")
         Try
             Dim db As New MaterialsFile
-            db.LoadFile(path)
+            ' A load that reads the file reports success.
+            Assert.True(db.LoadFile(path))
             Assert.Equal(2, db.NumOfFabrics())
             Dim brick = db.Fabrics(0)
             Assert.Equal("Brick", brick.Description)
