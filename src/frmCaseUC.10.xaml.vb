@@ -127,6 +127,10 @@ Partial Public Class frmCaseUC
                     ' and projecting shd(4) along the normal.
                     drawRect(mesh1, (tp6 + p0 + normal1 / 2 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) + vtp2 + tp2), (tp6 + p0 + normal1 / 2 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) + (vtp1 * shd_w) + vtp2 + tp4), (tp6 + p0 + normal1 + tp5 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) + (vtp1 * shd_w) + vtp2 + tp4), (tp6 + p0 + normal1 + tp5 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) + vtp2 + tp2))
                 End If
+                If shd(7, 0, shadeID) > 0 Then
+                    ' The same piece along the p3-side edge, projecting shd(7).
+                    drawRect(mesh1, (tp8 + p3 + normal1 / 2 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) - vtp2 + tp2), (tp8 + p3 + normal1 / 2 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) + (vtp1 * shd_w) - vtp2 + tp4), (tp8 + p3 + normal1 + tp7 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) + (vtp1 * shd_w) - vtp2 + tp4), (tp8 + p3 + normal1 + tp7 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) - vtp2 + tp2))
+                End If
             Next i
 
             object1 = New GeometryModel3D(mesh1, material1)
@@ -286,12 +290,11 @@ Partial Public Class frmCaseUC
                     ' the slats step sideways instead of along the height.
                     n = System.Math.Floor((w_length - Blindwidth) / (Blindseps + Blindwidth))
 
-                    ' By this point vtp2 has been rescaled to the centring offset. It is divided
-                    ' by its own length to get the direction back. That direction is undefined
-                    ' when the window height equals the panel height, because the offset is then
-                    ' zero.
-                    Q = Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * Blindseps
-                    R = Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * Blindwidth
+                    ' By this point vtp2 has been rescaled to the centring offset, which is zero
+                    ' or reversed when the window is as high as the panel or higher. vtp4 keeps
+                    ' the p0-to-p3 direction, so the slats take their direction from it.
+                    Q = Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * Blindseps
+                    R = Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * Blindwidth
 
                     If Cases(Caseid).sngIAMEXTBlind(blindID) = 0 Then
 
@@ -302,10 +305,10 @@ Partial Public Class frmCaseUC
                             S = p3 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) - vtp2 + ((j + 1) * R) + (j * Q)
                             U = p3 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) - vtp2 + (j * R) + (j * Q)
 
-                            tp5 = tp5 - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
-                            tp6 = tp6 + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
-                            S = S + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
-                            U = U - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            tp5 = tp5 - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            tp6 = tp6 + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            S = S + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            U = U - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
 
                             drawRect(mesh1, tp5, tp6, S, U)
 
@@ -320,10 +323,10 @@ Partial Public Class frmCaseUC
                             S = p3 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) - vtp2 + ((j + 1) * R) + (j * Q) + normal1
                             U = p3 + (vtp1 * shd_d) + (vtp1 * (i - 1) * (shd_d + shd_w)) - vtp2 + (j * R) + (j * Q) + normal1
 
-                            tp5 = tp5 - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
-                            tp6 = tp6 + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
-                            S = S + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
-                            U = U - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp2 / vtp2.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            tp5 = tp5 - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            tp6 = tp6 + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            S = S + (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) - (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
+                            U = U - (normal2 * Blindwidth / 2 * System.Math.Cos((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)) + (Vector3D.CrossProduct(vtp4 / vtp4.Length, normal2) * (Blindwidth / 2 - (Blindwidth / 2) * System.Math.Sin((Cases(Caseid).sngBlindAngle(blindID)) * Math.PI / 180)))
 
                             drawRect(mesh1, tp5, tp6, S, U)
 

@@ -161,16 +161,16 @@ Partial Public Class frmCaseUC
         If IsNumeric(sender.Text) Then
             Select Case sender.Name
                 Case "txtCaseMinY1", "txtCaseMaxY1"
-                    ' Min must be strictly below max; equal limits leave the flag off.
-                    If Convert.ToDouble(txtCaseMinY1.Text) < Convert.ToDouble(txtCaseMaxY1.Text) Then
+                    ' Both boxes must be numeric and min strictly below max; else the flag stays off.
+                    If IsNumeric(txtCaseMinY1.Text) AndAlso IsNumeric(txtCaseMaxY1.Text) AndAlso Convert.ToDouble(txtCaseMinY1.Text) < Convert.ToDouble(txtCaseMaxY1.Text) Then
                         OKtoPlot = True
                     End If
                 Case "txtFluxMinY1", "txtFluxMaxY1"
-                    If Convert.ToDouble(txtFluxMinY1.Text) < Convert.ToDouble(txtFluxMaxY1.Text) Then
+                    If IsNumeric(txtFluxMinY1.Text) AndAlso IsNumeric(txtFluxMaxY1.Text) AndAlso Convert.ToDouble(txtFluxMinY1.Text) < Convert.ToDouble(txtFluxMaxY1.Text) Then
                         OKtoPlotFlux = True
                     End If
                 Case "txtLoadMinY1", "txtLoadMaxY1"
-                    If Convert.ToDouble(txtLoadMinY1.Text) < Convert.ToDouble(txtLoadMaxY1.Text) Then
+                    If IsNumeric(txtLoadMinY1.Text) AndAlso IsNumeric(txtLoadMaxY1.Text) AndAlso Convert.ToDouble(txtLoadMinY1.Text) < Convert.ToDouble(txtLoadMaxY1.Text) Then
                         OKtoPlotLoad = True
                     End If
             End Select

@@ -303,11 +303,10 @@ Partial Public Class frmCaseUC
 
             Select Case intTag
 
-                ' Unlike the full run, this branch tests only the dimensions. The gain is used as
-                ' stored, even when it is -999.
+                ' As in the full run, an unset gain (-999) or dimension shows N/A.
                 Case 0
                     'COMPUTERS
-                    If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDALength > -999 Then
+                    If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDALength > -999 And Cases(Caseid).sngGainPower(intTag) > -999 Then
                         sngDisplayGain(0) = Cases(Caseid).sngGainPower(intTag) * Cases(Caseid).PDADepth * Cases(Caseid).PDALength
                         txtDisplayComputersPower.Text = (sngDisplayGain(0) / 1000).ToString("#0.00")
                     Else
@@ -317,7 +316,7 @@ Partial Public Class frmCaseUC
 
                 Case 1
                     'LIGHTS
-                    If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDALength > -999 Then
+                    If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDALength > -999 And Cases(Caseid).sngGainPower(intTag) > -999 Then
                         sngDisplayGain(1) = Cases(Caseid).sngGainPower(intTag) * Cases(Caseid).PDADepth * Cases(Caseid).PDALength
                         txtDisplayLightsPower.Text = (sngDisplayGain(1) / 1000).ToString("#0.00")
                     Else
@@ -327,7 +326,7 @@ Partial Public Class frmCaseUC
 
                 Case 2
                     'OCCUPANTS
-                    If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDALength > -999 Then
+                    If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDALength > -999 And Cases(Caseid).sngGainPower(intTag) > -999 Then
                         sngDisplayGain(2) = Cases(Caseid).sngMetabolism / Cases(Caseid).sngGainPower(intTag) * Cases(Caseid).PDADepth * Cases(Caseid).PDALength
                         txtDisplayOccupantsPower.Text = (sngDisplayGain(2) / 1000).ToString("#0.00")
                     Else

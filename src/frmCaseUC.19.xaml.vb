@@ -61,8 +61,10 @@ NextWall:
 
                 For k = 0 To Cases(Caseid).NLAY_in(5) - 1
                     ' Each slab layer adds its thickness over its conductivity, so this sums
-                    ' resistances.
-                    sngFoundationInsuThickness = sngFoundationInsuThickness + (Cases(Caseid).sngThickness(5, k) * 0.001) / MaterialFile.Fabrics(CInt(Cases(Caseid).intWallMaterialID(5, k))).ThermalConductivity
+                    ' resistances. A layer with material -1 adds nothing, as in the loop below.
+                    If Cases(Caseid).intWallMaterialID(5, k) > -1 Then
+                        sngFoundationInsuThickness = sngFoundationInsuThickness + (Cases(Caseid).sngThickness(5, k) * 0.001) / MaterialFile.Fabrics(CInt(Cases(Caseid).intWallMaterialID(5, k))).ThermalConductivity
+                    End If
                 Next
                 ' P2 is the averaged wall thickness plus the ground conductivity times the inner,
                 ' insulation and outer resistances, so it comes out as a thickness.
@@ -169,10 +171,16 @@ SkipCalc:
             End If
             pnlPDAResults_Paint()
         Else
-            ' Without custom climate data the text is stored directly, and the engine is not rerun
-            ' nor the results repainted.
-            Cases(Caseid).GroundTemp = sender.Text
-            warn_GroundTempExp.isDone(True)
+            ' Without custom climate data a valid text is stored directly, and the engine is not
+            ' rerun nor the results repainted. Empty or non-numeric text leaves it unset, as above.
+            Cases(Caseid).GroundTemp = -999
+            warn_GroundTempExp.isDone(False)
+            If IsNumeric(sender.Text) Then
+                Cases(Caseid).GroundTemp = sender.Text
+                warn_GroundTempExp.isDone(True)
+            ElseIf sender.Text <> "" Then
+                MsgBox("Please enter a valid ground temperature", MsgBoxStyle.Critical, "Error")
+            End If
         End If
 
     End Sub

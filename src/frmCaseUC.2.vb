@@ -135,22 +135,29 @@ Partial Public Class frmCaseUC
             YfgridEnd = maxYaxis1
 
         Else
-            ' Manual bounds are read only for these two panels; any other panel keeps the ByRef
-            ' values passed in. The text must convert to Double, or CType throws.
+            ' Manual bounds are read only for these two panels, and only while both boxes hold
+            ' numbers; otherwise the ByRef values passed in are kept.
             Select Case mypanel.Name
                 Case "pnlFluxResults"
-                    minYaxis1 = CType(txtFluxMinY1.Text, Double)
-                    maxYaxis1 = CType(txtFluxMaxY1.Text, Double)
+                    If IsNumeric(txtFluxMinY1.Text) And IsNumeric(txtFluxMaxY1.Text) Then
+                        minYaxis1 = CType(txtFluxMinY1.Text, Double)
+                        maxYaxis1 = CType(txtFluxMaxY1.Text, Double)
+                    End If
                 Case "pnlLoadResults"
-                    minYaxis1 = CType(txtLoadMinY1.Text, Double)
-                    maxYaxis1 = CType(txtLoadMaxY1.Text, Double)
+                    If IsNumeric(txtLoadMinY1.Text) And IsNumeric(txtLoadMaxY1.Text) Then
+                        minYaxis1 = CType(txtLoadMinY1.Text, Double)
+                        maxYaxis1 = CType(txtLoadMaxY1.Text, Double)
+                    End If
             End Select
+            ' Equal bounds would give a zero range, a zero divisor in the pixel scaling and Log10
+            ' of 0, so they are widened by 1 on each side as flat data is above.
+            If Abs(minYaxis1 - maxYaxis1) < 0.000001 Then
+                minYaxis1 = minYaxis1 - 1
+                maxYaxis1 = maxYaxis1 + 1
+            End If
             ySpacing = (maxYaxis1 - minYaxis1) / 10
             myMagnitude = 10 ^ Math.Floor(Log10(ySpacing))
 
-            ' If the typed max equals the typed min, the spacing is 0 and Log10 gives negative
-            ' infinity. The magnitude then comes out as 0, so the step falls back to 1 instead of
-            ' dividing by zero.
             If myMagnitude = 0 Then
                 YMantissa = 1
             Else

@@ -270,9 +270,13 @@ Partial Public Class frmCaseUC
     ''' </summary>
     Private Sub cmbClimateDataExp_SelectionChanged(ByVal sender As Object, ByVal e As SelectionChangedEventArgs) Handles cmbClimateDataExp.SelectionChanged
 
-        ' Clearing the items drops the selection to -1 and raises this event. Returning here keeps
-        ' the index arithmetic below from running on an empty selection.
-        If cmbClimateDataExp.SelectedIndex < 0 Then Return
+        ' Clearing the items drops the selection to -1 and raises this event. The climate is then
+        ' marked missing, and returning here keeps the index arithmetic below from running on an
+        ' empty selection.
+        If cmbClimateDataExp.SelectedIndex < 0 Then
+            warn_ClimateComboExp.isDone(False)
+            Return
+        End If
         Dim Index As Integer
         If Cases(Caseid).IsCustomClimateData Then
             Index = Cases(Caseid).ClimateDataIndex

@@ -6,9 +6,9 @@ Partial Public Class frmCaseUC
     Private Sub cmbMonthExp_SelectionChanged() Handles cmbMonthExp.SelectionChanged
         warn_MonthComboExp.isDone(False)
 
-        ' The update is skipped only when the combo has no month past the first and the case has
-        ' no stored month yet. Otherwise the case month is rewritten from the combo.
-        If Not (cmbMonthExp.SelectedIndex < 1 And Cases(Caseid).Month < 1) Then
+        ' The update is skipped only when the combo has no month selected and the case has no
+        ' stored month yet. Otherwise the case month is rewritten from the combo.
+        If Not (cmbMonthExp.SelectedIndex < 0 And Cases(Caseid).Month < 1) Then
             ' Case months are 1-based while the combo index is 0-based, e.g. index 0 stores 1 and
             ' index 11 stores 12.
             Cases(Caseid).Month = cmbMonthExp.SelectedIndex + 1

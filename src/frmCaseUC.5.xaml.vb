@@ -153,14 +153,16 @@ Partial Public Class frmCaseUC
         Else
             warn_TimeMinDryBulbExp.isDone(True)
             warn_TimeMaxDryBulbExp.isDone(True)
-            ' Even without custom data, the slider still follows the box text, although nothing is
-            ' stored.
-            Select Case sender.Tag
-                Case 1  'min temp
-                    trackTimeMinExp.Value = sender.Text
-                Case 2  'max temp
-                    trackTimeMaxExp.Value = sender.Text
-            End Select
+            ' Even without custom data, the slider still follows a numeric box text, although
+            ' nothing is stored.
+            If IsNumeric(sender.Text) Then
+                Select Case sender.Tag
+                    Case 1  'min temp
+                        trackTimeMinExp.Value = sender.Text
+                    Case 2  'max temp
+                        trackTimeMaxExp.Value = sender.Text
+                End Select
+            End If
         End If
     End Sub
 

@@ -35,7 +35,7 @@ Partial Public Class frmCaseUC
         End Select
         'sets the exposed surface areas to 0 so that when the length, depth or height changes, the surface area is set to 0
         For i = 0 To 5
-            ' All six areas are cleared here and only recomputed inside the window loop below, so
+            ' All six areas are cleared here and only recomputed after the window loop below, so
             ' any rejected entry leaves them at 0.
             Cases(Caseid).sngAWall(i) = 0.0!
         Next
@@ -43,17 +43,6 @@ Partial Public Class frmCaseUC
         If sender.Text <> "" Then
             If IsNumeric(sender.Text) Then
                 If Convert.ToSingle(sender.Text) > 0 Then
-                    Select Case sender.Tag
-                        Case 1
-                            Cases(Caseid).PDALength = Convert.ToSingle(sender.Text)
-                            myPDALength = Cases(Caseid).PDALength
-                        Case 2
-                            Cases(Caseid).PDADepth = Convert.ToSingle(sender.Text)
-                            myPDADepth = Cases(Caseid).PDADepth
-                        Case 3
-                            Cases(Caseid).PDAHeight = Convert.ToSingle(sender.Text)
-                            myPDAHeight = Cases(Caseid).PDAHeight
-                    End Select
                     'test to make sure that the wall is greater than the window.
                     For i = 0 To 3
                         If Cases(Caseid).boolContainsWindow(i) = True Then
@@ -101,25 +90,39 @@ Partial Public Class frmCaseUC
                             End Select
 
                         End If
-                        ' Walls 0 and 2 use length x height, walls 1 and 3 use depth x height, and
-                        ' ceiling and floor use length x depth. For example, L=5, D=4, H=3 gives
-                        ' 15, 12, 15, 12, 20, 20.
+                    Next i
+                    ' The dimension is stored only once every windowed wall has passed.
+                    Select Case sender.Tag
+                        Case 1
+                            Cases(Caseid).PDALength = Convert.ToSingle(sender.Text)
+                            myPDALength = Cases(Caseid).PDALength
+                        Case 2
+                            Cases(Caseid).PDADepth = Convert.ToSingle(sender.Text)
+                            myPDADepth = Cases(Caseid).PDADepth
+                        Case 3
+                            Cases(Caseid).PDAHeight = Convert.ToSingle(sender.Text)
+                            myPDAHeight = Cases(Caseid).PDAHeight
+                    End Select
+                    ' Walls 0 and 2 use length x height, walls 1 and 3 use depth x height, and
+                    ' ceiling and floor use length x depth. For example, L=5, D=4, H=3 gives
+                    ' 15, 12, 15, 12, 20, 20. While a dimension is still unset the areas stay 0.
+                    If Cases(Caseid).PDALength > -999 And Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDAHeight > -999 Then
                         Cases(Caseid).sngAWall(0) = Cases(Caseid).PDALength * Cases(Caseid).PDAHeight
                         Cases(Caseid).sngAWall(1) = Cases(Caseid).PDADepth * Cases(Caseid).PDAHeight
                         Cases(Caseid).sngAWall(2) = Cases(Caseid).PDALength * Cases(Caseid).PDAHeight
                         Cases(Caseid).sngAWall(3) = Cases(Caseid).PDADepth * Cases(Caseid).PDAHeight
                         Cases(Caseid).sngAWall(4) = Cases(Caseid).PDALength * Cases(Caseid).PDADepth
                         Cases(Caseid).sngAWall(5) = Cases(Caseid).PDALength * Cases(Caseid).PDADepth
-                        Select Case sender.Tag
-                            Case 1
-                                warn_lengthExp.isDone(True)
-                            Case 2
-                                warn_depthExp.isDone(True)
-                            Case 3
-                                warn_heightExp.isDone(True)
-                        End Select
-                        RunAdmitEngine(-999)
-                    Next i
+                    End If
+                    Select Case sender.Tag
+                        Case 1
+                            warn_lengthExp.isDone(True)
+                        Case 2
+                            warn_depthExp.isDone(True)
+                        Case 3
+                            warn_heightExp.isDone(True)
+                    End Select
+                    RunAdmitEngine(-999)
                 Else
                     MsgBox("Please enter a valid building dimension", MsgBoxStyle.Critical, "Error")
                 End If
@@ -311,9 +314,8 @@ Partial Public Class frmCaseUC
             End If
             convertAirTightness(0)
         End If
-        ' This is set even when this radio is not checked, which matters when the handler is
-        ' called directly.
-        warn_internalExp.isDone(True)
+        ' When this radio is not checked, the warning keeps what rbInternalExp_Checked's
+        ' one-external check set.
         pic3DView_Paint()
 
     End Sub
@@ -448,7 +450,7 @@ Partial Public Class frmCaseUC
         myContextMenu.Items(0).Header = " - " + strTemp + " - "
         ' Both handlers are called directly because setting IsChecked to its current value raises
         ' no Checked event. Each handler updates case data only for its own checked radio.
-        ' rbExternalExp_Checked runs last and always marks warn_internalExp done.
+        ' rbInternalExp_Checked runs first and its one-external check sets warn_internalExp.
         rbInternalExp_Checked(sender, e)
         rbExternalExp_Checked(sender, e)
 

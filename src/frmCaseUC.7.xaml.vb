@@ -177,16 +177,16 @@ Partial Public Class frmCaseUC
             lblgVAL1Exp.IsEnabled = False
 
 
-            ' 0 is single glazing, 1 is double and 2 is custom. Only custom enables the U and g
+            ' 0 is double glazing, 1 is triple and 2 is custom. Only custom enables the U and g
             ' controls, and any other index means no window, with both values set to -999.
-            If Cases(Caseid).intGlazingType(intSurface) = 0 Then 'single glass
+            If Cases(Caseid).intGlazingType(intSurface) = 0 Then 'double glass
                 ' Setting the slider raises ValueChanged, which writes the U box and so validates
                 ' the preset and calls GET_GLASS through the normal text handler.
-                trackUValueExp.Value = 1.54F
-                trackgValueExp.Value = 0.6F
-            ElseIf Cases(Caseid).intGlazingType(intSurface) = 1 Then  ' double glass
-                trackUValueExp.Value = 1.54F
-                trackgValueExp.Value = 0.49F
+                trackUValueExp.Value = sngUDoubleGlazed
+                trackgValueExp.Value = snggDoubleGlazed
+            ElseIf Cases(Caseid).intGlazingType(intSurface) = 1 Then  ' triple glass
+                trackUValueExp.Value = sngUTripleGlazed
+                trackgValueExp.Value = snggTripleGlazed
             ElseIf Cases(Caseid).intGlazingType(intSurface) = 2 Then  'custom
 
                 lblUValue1.IsEnabled = True
@@ -469,6 +469,8 @@ Partial Public Class frmCaseUC
                 Exit For
             End If
         Next
+        ' A failing surface clears the tick that an earlier complete surface set.
+        If Not fullMatData Then warn_materialcomboExp.isDone(False)
         ' Reset area - incase the building dimensions have changed
         ' lineair dimensions are known only after valid R-value is entered.
         If Cases(Caseid).PDALength = -999 Then

@@ -161,6 +161,7 @@ Partial Public Class frmCaseUC
         CmUserDepth = CmUserSpecifiedDepth
         Cm30 = 0    'initialize the value of Cm30 before its integration step
         Cm100 = 0   'initialize the value of Cm100 before its integration step
+        CmUser = 0  'initialize the value of CmUser before its integration step
         TooTarget = 0.08
         For i = 1 To NLAY
             ' A gap layer gets an equivalent conductivity from its thickness in m and its

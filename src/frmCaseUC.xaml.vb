@@ -39,7 +39,7 @@ Partial Public Class frmCaseUC
     ''' frmCaseUC.sngUDoubleGlazed without a form.
     ''' </summary>
     Public Const sngUDoubleGlazed As Single = 1.54
-    Public Const sngUTripleGlazed As Single = 1.54
+    Public Const sngUTripleGlazed As Single = 0.8
     Public Const snggDoubleGlazed As Single = 0.6
     Public Const snggTripleGlazed As Single = 0.49
 
