@@ -412,11 +412,6 @@ Public Class CaseData
             ' construction and an edit in one leaves the other as it was.
             With Constructions(intNoDefaultConstructions + i)
                 .CopyFrom(CpyCase.Constructions(intNoDefaultConstructions + i))
-                .IsUYConstruction = CpyCase.Constructions(intNoDefaultConstructions + i).IsUYConstruction
-                .UConstruction = CpyCase.Constructions(intNoDefaultConstructions + i).UConstruction
-                .YConstruction = CpyCase.Constructions(intNoDefaultConstructions + i).YConstruction
-                .IsInternal = CpyCase.Constructions(intNoDefaultConstructions + i).IsInternal
-                .IsWall = CpyCase.Constructions(intNoDefaultConstructions + i).IsWall
             End With
         Next
 

@@ -89,13 +89,17 @@ Public Class ElementData
     Public myIsWall As Boolean
 
     ''' <summary>
-    ''' Copies the name, layer counts, thicknesses and element IDs only. IsUYConstruction, U, Y,
-    ''' IsInternal and IsWall keep this element's current values. A Nothing argument throws.
+    ''' Copies every field, so the copy shares nothing with CpyElem. A Nothing argument throws.
     ''' </summary>
     Sub CopyFrom(ByVal CpyElem As ElementData)
 
         Dim i, j, k As Integer
         myName = CpyElem.myName
+        myIsUYConstruction = CpyElem.myIsUYConstruction
+        myUConstruction = CpyElem.myUConstruction
+        myYConstruction = CpyElem.myYConstruction
+        myIsInternal = CpyElem.myIsInternal
+        myIsWall = CpyElem.myIsWall
         For i = 0 To 1
             myNumLayers(i) = CpyElem.myNumLayers(i)
         Next
