@@ -145,6 +145,13 @@ Partial Public Class frmCaseUC
 
     End Sub
 
+    ''' <summary>
+    ''' True while both limit boxes hold numbers and the minimum is strictly below the maximum.
+    ''' </summary>
+    Private Function AxisLimitsValid(ByVal minBox As TextBox, ByVal maxBox As TextBox) As Boolean
+        Return IsNumeric(minBox.Text) AndAlso IsNumeric(maxBox.Text) AndAlso Convert.ToDouble(minBox.Text) < Convert.ToDouble(maxBox.Text)
+    End Function
+
     Private Sub txtAxis_LostFocus(sender As Object, e As RoutedEventArgs) Handles txtCaseMaxY1.LostFocus, txtCaseMinY1.LostFocus, txtFluxMaxY1.LostFocus, txtFluxMinY1.LostFocus, txtLoadMaxY1.LostFocus, txtLoadMinY1.LostFocus
         'Check if numeric adn >
         Select Case sender.Name
@@ -162,15 +169,15 @@ Partial Public Class frmCaseUC
             Select Case sender.Name
                 Case "txtCaseMinY1", "txtCaseMaxY1"
                     ' Both boxes must be numeric and min strictly below max; else the flag stays off.
-                    If IsNumeric(txtCaseMinY1.Text) AndAlso IsNumeric(txtCaseMaxY1.Text) AndAlso Convert.ToDouble(txtCaseMinY1.Text) < Convert.ToDouble(txtCaseMaxY1.Text) Then
+                    If AxisLimitsValid(txtCaseMinY1, txtCaseMaxY1) Then
                         OKtoPlot = True
                     End If
                 Case "txtFluxMinY1", "txtFluxMaxY1"
-                    If IsNumeric(txtFluxMinY1.Text) AndAlso IsNumeric(txtFluxMaxY1.Text) AndAlso Convert.ToDouble(txtFluxMinY1.Text) < Convert.ToDouble(txtFluxMaxY1.Text) Then
+                    If AxisLimitsValid(txtFluxMinY1, txtFluxMaxY1) Then
                         OKtoPlotFlux = True
                     End If
                 Case "txtLoadMinY1", "txtLoadMaxY1"
-                    If IsNumeric(txtLoadMinY1.Text) AndAlso IsNumeric(txtLoadMaxY1.Text) AndAlso Convert.ToDouble(txtLoadMinY1.Text) < Convert.ToDouble(txtLoadMaxY1.Text) Then
+                    If AxisLimitsValid(txtLoadMinY1, txtLoadMaxY1) Then
                         OKtoPlotLoad = True
                     End If
             End Select

@@ -108,7 +108,7 @@ Partial Public Class frmCaseUC
                     Else
                         ' Limits that are not numbers, or whose max is not above min, leave the plot
                         ' empty behind the insufficient-data notice.
-                        If Not (IsNumeric(txtCaseMinY1.Text) AndAlso IsNumeric(txtCaseMaxY1.Text) AndAlso Convert.ToDouble(txtCaseMinY1.Text) < Convert.ToDouble(txtCaseMaxY1.Text)) Then Exit Sub
+                        If Not AxisLimitsValid(txtCaseMinY1, txtCaseMaxY1) Then Exit Sub
                         minTemp = Convert.ToDouble(txtCaseMinY1.Text)
                         maxTemp = Convert.ToDouble(txtCaseMaxY1.Text)
                         ' divide this range into 10 steps
