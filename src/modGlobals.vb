@@ -19,8 +19,8 @@ Module modGlobals
 
     Public blackpen As New System.Drawing.Pen(System.Drawing.Color.Black, 2)
     Public bluepen As New System.Drawing.Pen(System.Drawing.Color.Blue, 2)
-    Public extColor As Color = Color.FromRgb(CByte(170), CByte(170), CByte(170))
-    Public inColor As Color = Color.FromRgb(CByte(0), CByte(0), CByte(0))
+    Public extColor As Color = Color.FromRgb(170, 170, 170)
+    Public inColor As Color = Color.FromRgb(0, 0, 0)
 
     'marks a value that has not been entered
     Public Const NoValueI As Integer = -999
@@ -45,10 +45,7 @@ Module modGlobals
 
     'window vents and plant
     Public Const intPlantTypes As Integer = 3
-    ''' <summary>
-    ''' The first plant type shares its value, 50, with sngDefaultPcgRad.
-    ''' </summary>
-    Public sngDefaultPlantPcgRad() As Single = New Single(intPlantTypes - 1) {sngDefaultPcgRad, 75.0, 10.0}
+    Public sngDefaultPlantPcgRad() As Single = New Single(intPlantTypes - 1) {50.0, 75.0, 10.0}
     Public Const intInfiltrationTypes As Integer = 3
     Public sngDefaultInfiltration() As Single = New Single(intInfiltrationTypes - 1) {3.0, 7.0, 20.0}
     Public Const intVentTypes As Integer = 3
@@ -157,19 +154,15 @@ Module modGlobals
                                                                     {intCarpet, intChipboard, intTimberStud, intCavityUnlined, -999, -999}, _
                                                                     {intStructuralSteel, intPhenolic, intStructuralSteel, -999, -999, -999}}
 
-    ''' <summary>
-    ''' Entries written as sngDefaultPcgRad and sngDefaultMetabolism take those constants' values,
-    ''' 50 and 70. Changing either constant also changes these thicknesses.
-    ''' </summary>
     Public sngDefaultThickness(,) As Single = New Single(14, 5) {{13, 220, -999, -999, -999, -999}, _
                                                                  {13, 215, 13, -999, -999, -999}, _
-                                                                 {13, 140, 9, sngDefaultPcgRad, 102, -999}, _
-                                                                 {13, 100, sngDefaultPcgRad, sngDefaultPcgRad, 102, -999}, _
-                                                                 {13, 100, 75.0, sngDefaultPcgRad, 102, -999}, _
-                                                                 {13, 15, sngDefaultPcgRad, 150.0, 100.0, 25.0}, _
-                                                                 {13, 15, 215, sngDefaultPcgRad, 8, -999}, _
+                                                                 {13, 140, 9, 50, 102, -999}, _
+                                                                 {13, 100, 50, 50, 102, -999}, _
+                                                                 {13, 100, 75.0, 50, 102, -999}, _
+                                                                 {13, 15, 50, 150.0, 100.0, 25.0}, _
+                                                                 {13, 15, 215, 50, 8, -999}, _
                                                                  {13, 215, 125, 8, -999, -999}, _
-                                                                 {125, sngDefaultMetabolism, sngDefaultMetabolism, -999, -999, -999}, _
+                                                                 {125, 70, 70, -999, -999, -999}, _
                                                                  {13, 15, 11, 125, 11, 8}, _
                                                                  {8, 65, 175, 200, -999, -999}, _
                                                                  {150, -999, -999, -999, -999, -999}, _
@@ -639,12 +632,10 @@ Module modGlobals
                 CliDat.warmMinDryBulb = CType(FormatSF(CDbl(MonthNode.ChildNodes.Item(6).InnerText), 4), Single)
                 CliDat.warmTimeMinDryBulb = CType(MonthNode.ChildNodes.Item(8).InnerText, Single)
                 CliDat.warmMaxDryBulb = CType(FormatSF(CDbl(MonthNode.ChildNodes.Item(9).InnerText), 4), Single)
-                ' intTiles and intScreed are material ID constants, used here only for their
-                ' values 11 and 13 as child positions. Renumbering those materials would change
-                ' which month fields are read. Positions 1, 4, 7 and 10 are not read.
-                CliDat.warmTimeMaxDryBulb = CType(MonthNode.ChildNodes.Item(intTiles).InnerText, Single)
+                ' Positions 1, 4, 7 and 10 are not read.
+                CliDat.warmTimeMaxDryBulb = CType(MonthNode.ChildNodes.Item(11).InnerText, Single)
                 CliDat.DirectSolarFactor = CType(FormatSF(CDbl(MonthNode.ChildNodes.Item(12).InnerText), 4), Single)
-                CliDat.DiffuseSolarFactor = CType(FormatSF(CDbl(MonthNode.ChildNodes.Item(intScreed).InnerText), 4), Single)
+                CliDat.DiffuseSolarFactor = CType(FormatSF(CDbl(MonthNode.ChildNodes.Item(13).InnerText), 4), Single)
                 CliDat.Cloudiness = CType(FormatSF(CDbl(MonthNode.ChildNodes.Item(14).InnerText), 4), Single)
                 CliDatDB(MonID, LocID) = CliDat
                 MonID += 1
@@ -698,7 +689,7 @@ Module modGlobals
         Dim closestX As Double
         Dim closestY As Double
 
-        Dim rawX As Double
+        Dim rawY As Double
 
         For TimestepID = 0 To numOfPoints
             For ConID = 0 To numOfConstructions
@@ -756,13 +747,13 @@ Module modGlobals
             If ydist.Min < 15 Then
                 closestY = ydisplayPoints(closestid)
 
-                rawX = rawyPoints(closestid)
+                rawY = rawyPoints(closestid)
 
                 'mark point
                 markpoint(premycanv, closestX, closestY, 3)
                 ' The label shows the series value passed through FormatSF with 4, not the pixel
                 ' position.
-                addsometext(premycanv, FormatSF(rawX, 4).ToString, closestX, closestY, Colors.Gray)
+                addsometext(premycanv, FormatSF(rawY, 4).ToString, closestX, closestY, Colors.Gray)
             End If
         End If
     End Sub

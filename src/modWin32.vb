@@ -56,7 +56,7 @@ Module modWin32
             intSign = Math.Sign(dblInput)
             ' This is the decimal exponent of the leading digit, floored. For example, 1234.5
             ' gives 3, and 0.0456 gives -2.
-            intPwr = Int(CDbl(Math.Log10(Math.Abs(dblInput))))
+            intPwr = Int(Math.Log10(Math.Abs(dblInput)))
             ' Shifts so that intSF digits sit before the point, then rounds half to even. For
             ' example, 1234.5 with 3 figures gives 123.45, which rounds to 123.
             strTmp = CStr(Math.Round(dblInput * 10 ^ (intSF - 1 - intPwr)))
