@@ -445,9 +445,9 @@ Public Class CaseData
 
         intNumb_Surfaces = 6
 
-        intTurbClass = 2
+        intTurbClass = intDefaultTurbClass
 
-        sngPcgRad = 50
+        sngPcgRad = sngDefaultPcgRad
 
         Rso_in(0) = sngDefaultRso_in(0)
         Rso_in(1) = sngDefaultRso_in(1)
@@ -466,7 +466,7 @@ Public Class CaseData
 
         Altitude = -999
         GroundTemp = -999
-        GroundReflectance = 0.2
+        GroundReflectance = sngDefaultGroundReflectance
         Latitude = -999
 
         sngIAMWARM = 0
@@ -561,7 +561,7 @@ Public Class CaseData
         intVent = -1
 
         sngMaxVentRate = -999
-        sngFreshAir = 12
+        sngFreshAir = sngDefaultFreshAir
 
         For i = 0 To 2
 
@@ -572,7 +572,7 @@ Public Class CaseData
 
         Next
 
-        sngMetabolism = 70
+        sngMetabolism = sngDefaultMetabolism
 
         For j = 0 To intNumb_Surfaces - 1
             sngWindowArea(j) = 0

@@ -18,8 +18,7 @@ Public Class MaterialsFile
     End Sub
 
     Public Function NumOfFabrics() As Integer
-        Dim ReturnVal As Integer = NumberOfFabrics
-        Return ReturnVal
+        Return NumberOfFabrics
     End Function
 
     ''' <summary>
@@ -27,39 +26,25 @@ Public Class MaterialsFile
     ''' throws IndexOutOfRangeException, and before any load the array is Nothing.
     ''' </summary>
     Public Function Fabrics(ByVal ID As Integer) As FabricData
-        Dim ReturnVal As FabricData
-
-        ReturnVal = FabricsArray(ID)
-
-        Return ReturnVal
+        Return FabricsArray(ID)
 
     End Function
 
     Public Function NumOfGlasses() As Integer
-        Dim ReturnVal As Integer = NumberOfGlasses
-        Return ReturnVal
+        Return NumberOfGlasses
     End Function
 
     Public Function Glasses(ByVal ID As Integer) As GlassData
-        Dim ReturnVal As GlassData
-
-        ReturnVal = GlassesArray(ID)
-
-        Return ReturnVal
+        Return GlassesArray(ID)
 
     End Function
 
     Public Function NumOfGases() As Integer
-        Dim ReturnVal As Integer = NumberOfGases
-        Return ReturnVal
+        Return NumberOfGases
     End Function
 
     Public Function Gases(ByVal ID As Integer) As GasData
-        Dim ReturnVal As GasData
-
-        ReturnVal = GasesArray(ID)
-
-        Return ReturnVal
+        Return GasesArray(ID)
 
     End Function
 

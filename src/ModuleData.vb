@@ -76,11 +76,8 @@ Public Class ModuleData
             SetCavityShadeConvGain(TempCounter, CpyMod.CavityShadeConvGain(TempCounter))
         Next
 
-        Dim TempElement As ElementData
         For TempCounter = 0 To NumberOfElements - 1
-            TempElement = New ElementData()
-            TempElement = CpyMod.Elements(TempCounter)
-            ElementArray(TempCounter).CopyFrom(TempElement)
+            ElementArray(TempCounter).CopyFrom(CpyMod.Elements(TempCounter))
 
         Next
 

@@ -157,11 +157,9 @@ Partial Public Class frmCaseManagerUC
         myfrmMDI.Canvas3.Children.Clear()
 
         Dim selectedIndexes(lstCases.SelectedItems.Count - 1) As Integer
-        Dim or_index As Integer
         For i = 0 To lstCases.SelectedItems.Count - 1
             ' Same row-to-index mapping as in delete, so each entry is an index into Cases.
-            or_index = lstCases.Items.IndexOf(lstCases.SelectedItems(i))
-            selectedIndexes(i) = or_index
+            selectedIndexes(i) = lstCases.Items.IndexOf(lstCases.SelectedItems(i))
         Next i
 
 

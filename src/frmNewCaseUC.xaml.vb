@@ -58,7 +58,7 @@ Partial Public Class frmNewCaseUC
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles cmdOK.Click
 
         Dim newCase As Integer
-        Dim j, i As Integer
+        Dim j As Integer
         Dim found As Boolean
 
         ' Only an empty name is rejected. A name of spaces passes.

@@ -55,7 +55,7 @@ Public Class ProjectData
 
         UnitSystem = "SI"
         Exposure = 1
-        ExtHTC = 16.7
+        ExtHTC = EXT_HTC_NORMAL
         ' Assumes BaseDirectory ends with a path separator, so both databases resolve under the
         ' application folder.
         MaterialsDBFilename = AppDomain.CurrentDomain.BaseDirectory & "Databases\FORTRANPDAmaterials.xml"
@@ -210,15 +210,15 @@ Public Class RunData
     ''' <summary>
     ''' GValueDat is 2 by 2 until SizeGValues is called.
     ''' </summary>
-    Public Function GValues(ByVal Module_Renamed As Integer, ByVal Element As Integer) As Single
+    Public Function GValues(ByVal ModuleID As Integer, ByVal Element As Integer) As Single
 
-        GValues = GValueDat(Module_Renamed, Element)
+        GValues = GValueDat(ModuleID, Element)
 
     End Function
 
-    Public Sub SetGValues(ByVal Module_Renamed As Integer, ByVal Element As Integer, ByVal value As Single)
+    Public Sub SetGValues(ByVal ModuleID As Integer, ByVal Element As Integer, ByVal value As Single)
 
-        GValueDat(Module_Renamed, Element) = value
+        GValueDat(ModuleID, Element) = value
 
     End Sub
 
@@ -226,9 +226,9 @@ Public Class RunData
     ''' ReDim without Preserve discards every stored g-value, so call this before SetGValues. For
     ''' example, SizeGValues(3, 5) gives 4 by 6 entries, all 0.
     ''' </summary>
-    Public Sub SizeGValues(ByVal Module_Renamed As Integer, ByVal MaxElems As Integer)
+    Public Sub SizeGValues(ByVal MaxModules As Integer, ByVal MaxElems As Integer)
 
-        ReDim GValueDat(0 To Module_Renamed, 0 To MaxElems)
+        ReDim GValueDat(0 To MaxModules, 0 To MaxElems)
 
     End Sub
 

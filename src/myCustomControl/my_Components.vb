@@ -20,8 +20,7 @@ Namespace myCustomControl
 
             If (a) Then
                 Me.Foreground = New SolidColorBrush(Colors.Green)
-                Dim f As New FontFamily("WingDings")
-                Me.FontFamily = f
+                Me.FontFamily = New FontFamily("WingDings")
                 Me.Text = Convert.ToChar(61692)
                 done = True
                 ' A tick without a parent stands alone.
@@ -30,8 +29,7 @@ Namespace myCustomControl
                 End If
             Else
                 Me.Foreground = New SolidColorBrush(Colors.Red)
-                Dim f As New FontFamily("Arial")
-                Me.FontFamily = f
+                Me.FontFamily = New FontFamily("Arial")
                 Me.Text = "!"
                 done = False
                 If Not myparent Is Nothing Then
@@ -73,16 +71,14 @@ Namespace myCustomControl
             If (a) Then
                 Me.Foreground = New SolidColorBrush(Colors.Green)
 
-                Dim f As New FontFamily("WingDings")
-                Me.FontFamily = f
+                Me.FontFamily = New FontFamily("WingDings")
 
                 Me.Text = Convert.ToChar(61692)
 
                 done = True
             Else
                 Me.Foreground = New SolidColorBrush(Colors.Red)
-                Dim f As New FontFamily("Arial")
-                Me.FontFamily = f
+                Me.FontFamily = New FontFamily("Arial")
                 Me.Text = "!"
 
                 done = False
@@ -104,17 +100,17 @@ Namespace myCustomControl
 
         Sub checkChildren()
 
-            Dim cageDone As Boolean = True
+            Dim allDone As Boolean = True
 
             ' Stops at the first unfinished child.
             For i As Integer = 0 To kids.Count - 1
                 If (kids(i).getDone = False) Then
-                    cageDone = False
+                    allDone = False
                     Exit For
                 End If
             Next
 
-            If (cageDone) Then
+            If (allDone) Then
                 isDone(True)
             Else
                 isDone(False)
