@@ -24,9 +24,6 @@ Partial Public Class frmCaseUC
 
 
 #Region "drawing functions"
-    ''' <summary>
-    ''' Also the side count of the compass cone.
-    ''' </summary>
     Public Const shpOffset As Integer = 10
     Public Sub addDimensionLabels()
         Dim ptxbDraws As New System.Windows.Media.Media3D.Viewport2DVisual3D
@@ -359,7 +356,6 @@ Partial Public Class frmCaseUC
 
     End Sub
     Private Sub drawCylinder(ByRef mesh As System.Windows.Media.Media3D.MeshGeometry3D, ByVal pointA As Media3D.Point3D, ByVal pointB As Media3D.Point3D, ByVal radius As Double, ByVal nsides As Integer)
-        Dim innius As Double = 0.05
         ' draw a cylinder (ngon) defined by the 2 center points and the radius
         Dim vlocal As System.Windows.Media.Media3D.Vector3D
         ' pointA and pointB must differ, or the axis cannot be normalized.
@@ -481,9 +477,8 @@ Partial Public Class frmCaseUC
         launit = 40
         launit = -launit / 5
         ' launit is -8 here, so the cone base sits at the stalk end z = -8 and its tip at z =
-        ' -9.6, with radius 1 and shpOffset sides.
-        Dim consid As Double = launit * 1.2
-        drawCone(mesh, New Media3D.Point3D(0, -yoffset, launit), New Media3D.Point3D(0, -yoffset, consid), degShp_radius, shpOffset)
+        ' -9.6, with radius 1 and 10 sides.
+        drawCone(mesh, New Media3D.Point3D(0, -yoffset, launit), New Media3D.Point3D(0, -yoffset, launit * 1.2), degShp_radius, 10)
     End Sub
 
     Private Sub drawCompass()

@@ -12,7 +12,7 @@ Partial Public Class frmCaseUC
         txtPlantPcgRad.IsEnabled = False
         ' Indices 0 to 2 take a preset percentage, 3 allows a custom value, and anything else,
         ' including -1 for no selection, turns planting off.
-        If Cases(Caseid).intPlantType >= 0 And Cases(Caseid).intPlantType <= 2 Then
+        If Cases(Caseid).intPlantType >= 0 And Cases(Caseid).intPlantType <= intPlantTypes - 1 Then
             warn_PlantType.isDone(True)
             ' Setting the slider fires its ValueChanged, which updates the text box, which stores
             ' the value and reruns the engine.
@@ -276,7 +276,7 @@ Partial Public Class frmCaseUC
         Dim I As Integer
         Dim FDT2v As Double, FDT3v As Double, YADP As Double, RSO As Double = 0.0, RSI As Double = 0.0, RSUM As Double, RTOT As Double, S As Double, F As Double, DEL As Double = 0.05
         Dim RVAL As Double, SOL As Double, UVAL As Double
-        Dim AHC1001 As Double, CM1001 As Double, RDVAL1001 As Double, SDVAL1001 As Double, RDVALP1001 As Double, SDVALP1001 As Double
+        Dim UYCmUserSpecDepth As Double, UYCm30 As Double, UYCmUser As Double, UYCm100Depth As Double, UYCm30Depth As Double, UYCmUserDepth As Double
 
         Dim J As Integer
         For TT = 0 To 1
@@ -394,22 +394,22 @@ Partial Public Class frmCaseUC
                         T_in(I) = RESULTT(I) * 1000.0 'THIS CONVERTS FROM M to MM UNITS
                     Next
                     If Math.Abs(DEL) < 0.0001 Then
-                        CalcInternalHeatCapacities(IGAP_in, L, CON_in, T_in, RLAY_in, AHC1001, CP_in, RHO_in, UYCm100, CM1001, RDVAL1001, SDVAL1001, RDVALP1001, SDVALP1001)
+                        CalcInternalHeatCapacities(IGAP_in, L, CON_in, T_in, RLAY_in, UYCmUserSpecDepth, CP_in, RHO_in, UYCm100, UYCm30, UYCmUser, UYCm100Depth, UYCm30Depth, UYCmUserDepth)
                         If IAMEXT = 2 Then
                             ' Set to the layer count L solved for this exposure, 3 or 2.
                             ' Thicknesses are stored in mm per layer, TT and LLAY.
                             Cases(Caseid).Constructions(intConstruction)(LLAY) = 3
-                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(0) = 2
+                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(0) = intConcrete
                             Cases(Caseid).Constructions(intConstruction).Thickness(0, TT, LLAY) = T_in(1)
-                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(1) = 26
+                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(1) = intMineralWool
                             Cases(Caseid).Constructions(intConstruction).Thickness(1, TT, LLAY) = T_in(2)
-                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(2) = 2
+                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(2) = intConcrete
                             Cases(Caseid).Constructions(intConstruction).Thickness(2, TT, LLAY) = T_in(3)
                         ElseIf IAMEXT = 4 Then
                             Cases(Caseid).Constructions(intConstruction)(LLAY) = 2
-                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(0) = 2
+                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(0) = intConcrete
                             Cases(Caseid).Constructions(intConstruction).Thickness(0, TT, LLAY) = T_in(1)
-                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(1) = 26
+                            Cases(Caseid).Constructions(intConstruction).ConstrElemID(1) = intMineralWool
                             Cases(Caseid).Constructions(intConstruction).Thickness(1, TT, LLAY) = T_in(2)
                         End If
                         'Do error checking for all layers

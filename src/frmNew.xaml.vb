@@ -1,6 +1,4 @@
 Option Explicit On
-Imports PDAGraphicElements
-Imports PDAESPFile
 
 Partial Public Class frmCaseUC
     Inherits System.Windows.Controls.UserControl
@@ -37,7 +35,7 @@ Partial Public Class frmCaseUC
                 For i As Integer = 1 To MaterialFile.NumOfFabrics()
                     ' Binary StrComp makes this an exact, case-sensitive match against the fabric
                     ' description. c is the zero-based fabric index.
-                    If StrComp(CStr(matDataforDG(e).Material), MaterialFile.Fabrics(i - 1).Description, CompareMethod.Binary) = 0 Then
+                    If StrComp(matDataforDG(e).Material, MaterialFile.Fabrics(i - 1).Description, CompareMethod.Binary) = 0 Then
                         c = i - 1
                         Exit For
                     End If
@@ -45,7 +43,7 @@ Partial Public Class frmCaseUC
 
                 ' A row is kept only if its material has matched a fabric and its thickness is
                 ' above zero. All other rows are skipped and leave no slot behind.
-                If c > -1 And CDbl(matDataforDG(e).Thickness) > 0 Then
+                If c > -1 And matDataforDG(e).Thickness > 0 Then
                     Cases(Caseid).Constructions(i_con)(0) += 1
                     Cases(Caseid).Constructions(i_con)(1) += 1
                     ' The same thickness goes into all four [x, 0|1, 0|1] slots for this layer.
@@ -441,7 +439,7 @@ Partial Public Class frmCaseUC
         Select Case cmbExposure.SelectedIndex
             Case 0
                 If MyProject.UnitSystem = "SI" Then
-                    txtExtHTC.Text = 12.5
+                    txtExtHTC.Text = EXT_HTC_SHELTERED
                 Else
                     ' The non-SI constants are the SI values divided by about 5.678, e.g. 12.5 /
                     ' 5.678 ≈ 2.201. They are formatted before display.
@@ -452,7 +450,7 @@ Partial Public Class frmCaseUC
 
             Case 1
                 If MyProject.UnitSystem = "SI" Then
-                    txtExtHTC.Text = 16.7
+                    txtExtHTC.Text = EXT_HTC_NORMAL
                 Else
                     txtExtHTC.Text = FormatSF(2.941176470588235, 4)
                 End If
@@ -460,7 +458,7 @@ Partial Public Class frmCaseUC
 
             Case 2
                 If MyProject.UnitSystem = "SI" Then
-                    txtExtHTC.Text = 33.3
+                    txtExtHTC.Text = EXT_HTC_EXPOSED
                 Else
                     txtExtHTC.Text = FormatSF(5.8647411060232475, 4)
 
