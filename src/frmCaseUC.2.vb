@@ -47,10 +47,10 @@ Partial Public Class frmCaseUC
         Dim myWinName As String = GetType(Window1).Name
         ' Finds the open Window1 by type name; FirstOrDefault gives Nothing when none is open, and
         ' the status bar is then left alone.
-        Dim window2 As Window1 = Application.Current.Windows.Cast(Of Object).Where(Function(w) w.GetType.Name = myWinName).Select(Function(w) w).FirstOrDefault
-        If Not IsNothing(window2) Then
-            window2.PDAStatusBarImage.Opacity = 0.2
-            window2.PDAStatusBar.Text = "Press F1 for help."
+        Dim mainWindow As Window1 = Application.Current.Windows.Cast(Of Object).Where(Function(w) w.GetType.Name = myWinName).Select(Function(w) w).FirstOrDefault
+        If Not IsNothing(mainWindow) Then
+            mainWindow.PDAStatusBarImage.Opacity = 0.2
+            mainWindow.PDAStatusBar.Text = "Press F1 for help."
         End If
     End Sub
     '-------------------------------------------------------------------------
@@ -76,11 +76,10 @@ Partial Public Class frmCaseUC
         Dim yoriginpos As Integer = panelHeight - PlotOriginYPosRel
         Dim chartWidth As Integer = panelWidth - 70
         Dim chartHeight As Integer = panelHeight - 70
-        Dim maxYaxis2, minYaxis2, YRange, YRange2, YMantissa, Y2Mantissa, myMagnitude, ySpacing, FontHeight As Double
+        Dim maxYaxis2, minYaxis2, YRange, YRange2, YMantissa, Y2Mantissa, myMagnitude, ySpacing, XposPx As Double
         Dim YposPx, SeriesiLabel, labelValue, Series2Label As Double
         Dim i, j As Integer
         Dim m, q, s, t As Integer
-        Dim floatTextWidth, floaty2TextWidth As Double
         Dim TextVar, TextVar2 As System.Windows.Media.FormattedText
         Dim Colours As System.Collections.Generic.List(Of Color)
 
@@ -241,14 +240,14 @@ Partial Public Class frmCaseUC
         ' Draw hour gridlines
         For i = 1 To 24
             ' x offset of hour i from the plot origin; hour 24 lands on the chart's right edge.
-            FontHeight = i * chartWidth / 24
+            XposPx = i * chartWidth / 24
 
-            drawline(mypanel, PlotOriginXPos + CInt(FontHeight), yoriginpos, PlotOriginXPos + CInt(FontHeight), PlotOriginYPos - PlotHeight, Colors.LightGray, 1)
+            drawline(mypanel, PlotOriginXPos + CInt(XposPx), yoriginpos, PlotOriginXPos + CInt(XposPx), PlotOriginYPos - PlotHeight, Colors.LightGray, 1)
 
-            If i < shpOffset Then
-                addsometext(mypanel, CStr(i), PlotOriginXPos + CInt(FontHeight) - 3, yoriginpos, Colors.Black, 0)
+            If i < 10 Then
+                addsometext(mypanel, CStr(i), PlotOriginXPos + CInt(XposPx) - 3, yoriginpos, Colors.Black, 0)
             Else
-                addsometext(mypanel, CStr(i), PlotOriginXPos + CInt(FontHeight) - 6, yoriginpos, Colors.Black, 0)
+                addsometext(mypanel, CStr(i), PlotOriginXPos + CInt(XposPx) - 6, yoriginpos, Colors.Black, 0)
             End If
         Next
 
@@ -275,14 +274,12 @@ Partial Public Class frmCaseUC
         ' Axes labels
         drawline(mypanel, PlotOriginXPos, yoriginpos, PlotOriginXPos, yoriginpos - chartHeight, Colors.Black, 2)
         TextVar = New System.Windows.Media.FormattedText(series1Ylabel, System.Globalization.CultureInfo.GetCultureInfo("en-us"), System.Windows.FlowDirection.LeftToRight, New System.Windows.Media.Typeface("Tahoma"), 11, Brushes.Black)
-        floatTextWidth = TextVar.Width
-        addTextRotated(mypanel, series1Ylabel, PlotOriginXPos - 40, yoriginpos - chartHeight / 2 + floatTextWidth / 2, Colors.Black, -90)
+        addTextRotated(mypanel, series1Ylabel, PlotOriginXPos - 40, yoriginpos - chartHeight / 2 + TextVar.Width / 2, Colors.Black, -90)
 
         If series2Ylabel <> "" Then 'Add this if there is a second Y axis
             drawline(mypanel, PlotOriginXPos + chartWidth, yoriginpos, PlotOriginXPos + chartWidth, yoriginpos - chartHeight, Colors.Blue, 2)
             TextVar2 = New System.Windows.Media.FormattedText(series2Ylabel, System.Globalization.CultureInfo.GetCultureInfo("en-us"), System.Windows.FlowDirection.LeftToRight, New System.Windows.Media.Typeface("Tahoma"), 11, Brushes.Black)
-            floaty2TextWidth = TextVar2.Width
-            addTextRotated(mypanel, series2Ylabel, PlotOriginXPos + chartWidth + 20, yoriginpos - chartHeight / 2 + floaty2TextWidth / 2, Colors.Blue, -90)
+            addTextRotated(mypanel, series2Ylabel, PlotOriginXPos + chartWidth + 20, yoriginpos - chartHeight / 2 + TextVar2.Width / 2, Colors.Blue, -90)
         End If
 
         ' Only five colours; series beyond five reuse them through Mod.
@@ -308,7 +305,7 @@ Partial Public Class frmCaseUC
             ' apart. series1labels must then hold one entry per series.
             If intNoSeries1 > 1 Then
                 drawline(mypanel, PlotOriginXPos + 25 + m * 100, 17, PlotOriginXPos + 25 + m * 100 + 25, 17, Colours(m Mod Colours.Count), 2)
-                addsometext(mypanel, series1labels(m), PlotOriginXPos + shpElementWidth + m * 100 + 25, 10, Colors.Black, 0)
+                addsometext(mypanel, series1labels(m), PlotOriginXPos + 30 + m * 100 + 25, 10, Colors.Black, 0)
             End If
         Next
 

@@ -1,12 +1,6 @@
 Partial Public Class frmCaseUC
     Inherits System.Windows.Controls.UserControl
 
-#Region "Variables"
-#End Region
-
-#Region "Controls"
-#End Region
-
 #Region "Sub, Events Relating to Climate Data Frame"
     Private Sub cmdChangeName_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles cmdChangeName.Click
 

@@ -37,9 +37,6 @@ Partial Public Class frmCaseUC
     Private OKtoPlotAdmittance As Boolean
 #End Region 'Public Declarations
 
-#Region "Controls"
-#End Region
-
 #Region "Procedures and functions"
 
     Private Sub UpdateAdmittance()

@@ -3,15 +3,12 @@ Imports System.Windows.Controls
 Imports Microsoft.Win32
 Imports System.Windows
 Imports System.Math
-Imports System.Printing
-Imports System.Windows.Printing
 Imports System.Windows.Media
 Imports System.Windows.Media.Effects
 Imports System.Data.SqlClient
 Imports System.Globalization.CultureInfo
 Imports System.Globalization.NumberFormatInfo
 Imports System.Windows.Visibility
-Imports System.Data.SqlServerCe
 Imports System.Collections.ObjectModel
 
 Partial Public Class frmCaseUC
