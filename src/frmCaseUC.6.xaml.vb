@@ -362,8 +362,8 @@ Partial Public Class frmCaseUC
 
         ' Window fields are filled only when the stored area is above zero.
         If Cases(Caseid).sngWindowArea(intSurface) > 0 Then
-            txtWindowLengthExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngWindowLength(intSurface), 3))
-            txtWindowHeightExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngWindowHeight(intSurface), 3))
+            txtWindowLengthExp.Text = FormatSF(Cases(Caseid).sngWindowLength(intSurface), 3)
+            txtWindowHeightExp.Text = FormatSF(Cases(Caseid).sngWindowHeight(intSurface), 3)
             txtWindowMultiplier.Text = Convert.ToString(Cases(Caseid).intWindowMult(intSurface))
         Else
             txtWindowLengthExp.Text = ""
@@ -384,32 +384,32 @@ Partial Public Class frmCaseUC
         ' First index of sngPDA_SHD: 0/1 are the left fin depth and distance, 2/3 the right fin,
         ' 4/5 the overhang and 7/8 the sill. A depth of 0 blanks both fields.
         If Cases(Caseid).sngPDA_SHD(0, 0, intSurface) > 0 Then
-            Me.txtLeftFinDepthExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(0, 0, intSurface), 3))
-            Me.txtLeftFinDistExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(1, 0, intSurface), 3))
+            Me.txtLeftFinDepthExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(0, 0, intSurface), 3)
+            Me.txtLeftFinDistExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(1, 0, intSurface), 3)
         Else
             Me.txtLeftFinDepthExp.Text = ""
             Me.txtLeftFinDistExp.Text = ""
         End If
 
         If Cases(Caseid).sngPDA_SHD(2, 0, intSurface) > 0 Then
-            Me.txtRightFinDepthExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(2, 0, intSurface), 3))
-            Me.txtRightFinDistExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(3, 0, intSurface), 3))
+            Me.txtRightFinDepthExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(2, 0, intSurface), 3)
+            Me.txtRightFinDistExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(3, 0, intSurface), 3)
         Else
             Me.txtRightFinDepthExp.Text = ""
             Me.txtRightFinDistExp.Text = ""
         End If
 
         If Cases(Caseid).sngPDA_SHD(4, 0, intSurface) > 0 Then
-            Me.txtOverhangDepthExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(4, 0, intSurface), 3))
-            Me.txtOverhangDistExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(5, 0, intSurface), 3))
+            Me.txtOverhangDepthExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(4, 0, intSurface), 3)
+            Me.txtOverhangDistExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(5, 0, intSurface), 3)
         Else
             Me.txtOverhangDepthExp.Text = ""
             Me.txtOverhangDistExp.Text = ""
         End If
 
         If Cases(Caseid).sngPDA_SHD(7, 0, intSurface) > 0 Then
-            Me.txtSillDepthExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(7, 0, intSurface), 3))
-            Me.txtSillDistExp.Text = Convert.ToString(FormatSF(Cases(Caseid).sngPDA_SHD(8, 0, intSurface), 3))
+            Me.txtSillDepthExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(7, 0, intSurface), 3)
+            Me.txtSillDistExp.Text = FormatSF(Cases(Caseid).sngPDA_SHD(8, 0, intSurface), 3)
         Else
             Me.txtSillDepthExp.Text = ""
             Me.txtSillDistExp.Text = ""

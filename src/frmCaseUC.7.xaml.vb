@@ -3,10 +3,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class frmCaseUC
     Inherits System.Windows.Controls.UserControl
 
-    '---------------------Variables---------------------------
-    '-----------------------End Variables---------------------
-
-
     ''' <summary>
     ''' Sets fullMatData only when every surface has at least one layer and all its layer
     ''' thicknesses are above 0. Each surface with a window also needs U and g above -999 and a zero
@@ -17,10 +13,10 @@ Partial Public Class frmCaseUC
 
         'There are six surfaces (index 0 to 5)
         Dim j As Integer = 0
-        For Layer As Integer = 0 To Cases(Caseid).intNumb_Surfaces - 1
-            If Cases(Caseid).NLAY_in(Layer) > 0 Then
-                For j = 1 To Cases(Caseid).NLAY_in(Layer)
-                    If System.Convert.ToSingle(Cases(Caseid).sngThickness(Layer, j - 1)) > 0 Then
+        For intSurf As Integer = 0 To Cases(Caseid).intNumb_Surfaces - 1
+            If Cases(Caseid).NLAY_in(intSurf) > 0 Then
+                For j = 1 To Cases(Caseid).NLAY_in(intSurf)
+                    If Cases(Caseid).sngThickness(intSurf, j - 1) > 0 Then
                         fullMatData = True
                     Else
                         fullMatData = False
@@ -36,9 +32,9 @@ Partial Public Class frmCaseUC
                 Exit For
             End If
 
-            If Cases(Caseid).boolContainsWindow(Layer) = True Then
-                If Cases(Caseid).sngGlazingUValue(Layer) > -999 And Cases(Caseid).snggValue(Layer) > -999 Then
-                    If Get_glassIERR(Layer) = 0 Then
+            If Cases(Caseid).boolContainsWindow(intSurf) = True Then
+                If Cases(Caseid).sngGlazingUValue(intSurf) > -999 And Cases(Caseid).snggValue(intSurf) > -999 Then
+                    If Get_glassIERR(intSurf) = 0 Then
                         fullMatData = True
                     Else
                         fullMatData = False
@@ -368,7 +364,7 @@ Partial Public Class frmCaseUC
         Dim indx As Integer
         If i_surf > -1 Then ' not a ground floor
             For C = 1 To Cases(Caseid).NLAY_in(i_surf)
-                If System.Convert.ToSingle(Cases(Caseid).sngThickness(i_surf, C - 1)) > 0 Then
+                If Cases(Caseid).sngThickness(i_surf, C - 1) > 0 Then
                     bTHK = True
                 Else
                     bTHK = False
@@ -450,7 +446,7 @@ Partial Public Class frmCaseUC
         For L As Integer = 0 To 5
             If Cases(Caseid).NLAY_in(L) > 0 Then
                 For C = 1 To Cases(Caseid).NLAY_in(L)
-                    If Convert.ToSingle(Cases(Caseid).sngThickness(L, C - 1)) > 0 Then
+                    If Cases(Caseid).sngThickness(L, C - 1) > 0 Then
                         bTHKFull = True
                         fullMatData = True
                         warn_materialcomboExp.isDone(True)
@@ -492,7 +488,7 @@ Partial Public Class frmCaseUC
             If bTHKFull = True And warn_ExpSiteData.getDone And warn_ExpBuildingData.getDone And warn_ExpVent.getDone And warn_ExpGains.getDone And warn_ExpSurfaceProps.getDone And warn_Advanced.getDone Then
                 Call AdmitEngine(Caseid)
                 lblIERRVAL.Text = Convert.ToString(VB_IERR)
-                lblTAIRSSWAvgVAL.Text = Convert.ToString(FormatSF(TAIRSSWAvg, 3))
+                lblTAIRSSWAvgVAL.Text = FormatSF(TAIRSSWAvg, 3)
                 'data to show in UC
                 Array.Copy(TAIRSSWout, Cases(Caseid).myTAIRSSWout, 24)
                 Array.Copy(TEXTout, Cases(Caseid).myTEXTout, 24)

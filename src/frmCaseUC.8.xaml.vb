@@ -13,18 +13,6 @@ Imports System.Windows.Media.Effects
 Partial Public Class frmCaseUC
     Inherits System.Windows.Controls.UserControl
 
-#Region "Plotting support"
-
-#End Region
-
-#Region "Private variables for surface data loops"
-
-#End Region
-
-#Region "Controls"
-
-#End Region
-
 #Region "Private Sub pnlPDAResults_Paint()"
     Private Sub pnlPDAResults_Paint()
         '
@@ -45,15 +33,15 @@ Partial Public Class frmCaseUC
                     Dim residual As Double
                     Dim niceNumber As Integer
                     Dim ExtData(23), InData(23) As Double
-                    Dim sInsideColor, sCoolingColor, sHeatingColor, sYAxisLabel As String
+                    Dim sYAxisLabel As String
                     Dim z As Double
                     Dim hours As Double
-                    Dim VertAxis10pc, VertAxis As System.Drawing.PointF()
+                    Dim InPoints, ExtPoints As System.Drawing.PointF()
                     Dim TextFT As FormattedText
                     Dim textWidth As Double
                     Dim setY As Double
-                    ReDim VertAxis(24)
-                    ReDim VertAxis10pc(24)
+                    ReDim ExtPoints(24)
+                    ReDim InPoints(24)
                     '
                     ChartWidth = pnlPDAResults.ActualWidth
                     ChartHeight = pnlPDAResults.ActualHeight
@@ -157,9 +145,7 @@ Partial Public Class frmCaseUC
                         ' hour 0 falls on the Y axis.
                         hours = k * PlotWidth / 24
                         Call drawline(pnlPDAResults, PlotOriginXPos + Convert.ToInt32(hours), PlotOriginYPos, PlotOriginXPos + Convert.ToInt32(hours), PlotOriginYPos - PlotHeight, System.Windows.Media.Colors.LightGray, 1)
-                        ' shpOffset is 10 here, so one-digit hours shift 3 px and two-digit hours
-                        ' shift 6 px to sit centred under their line.
-                        If k < shpOffset Then
+                        If k < 10 Then
                             Call addsometext(pnlPDAResults, Convert.ToString(k), PlotOriginXPos + Convert.ToInt32(hours) - 3, PlotOriginYPos, System.Windows.Media.Colors.Black, 0)
                         Else
                             Call addsometext(pnlPDAResults, Convert.ToString(k), PlotOriginXPos + Convert.ToInt32(hours) - 6, PlotOriginYPos, System.Windows.Media.Colors.Black, 0)
@@ -168,10 +154,10 @@ Partial Public Class frmCaseUC
                     For k As Integer = 1 To 24
                         ' Element k holds hour k, taken from index k-1 of the stored series. Point
                         ' 0 is filled separately below.
-                        VertAxis(k).X = PlotOriginXPos + (PlotWidth * k / 24)
-                        VertAxis(k).Y = PlotOriginYPos - ((Cases(Caseid).myTEXTout(k - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
-                        VertAxis10pc(k).X = PlotOriginXPos + (PlotWidth * k / 24)
-                        VertAxis10pc(k).Y = PlotOriginYPos - ((Cases(Caseid).myTAIRSSWout(k - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
+                        ExtPoints(k).X = PlotOriginXPos + (PlotWidth * k / 24)
+                        ExtPoints(k).Y = PlotOriginYPos - ((Cases(Caseid).myTEXTout(k - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
+                        InPoints(k).X = PlotOriginXPos + (PlotWidth * k / 24)
+                        InPoints(k).Y = PlotOriginYPos - ((Cases(Caseid).myTAIRSSWout(k - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
                     Next
                     ' determine if zero line is showing
                     If maxTemp < 0 Then
@@ -184,13 +170,13 @@ Partial Public Class frmCaseUC
                         setY = PlotOriginYPos - ((0 - minTemp) * PlotHeight / (maxTemp - minTemp))
                     End If
                     ' assigning start points for each line
-                    VertAxis(0).X = PlotOriginXPos
+                    ExtPoints(0).X = PlotOriginXPos
                     ' Point 0 sits on the Y axis but takes hour 24's value, so each curve starts
                     ' from the end of the previous day, treating the 24 hours as a repeating
                     ' cycle.
-                    VertAxis(0).Y = PlotOriginYPos - ((Cases(Caseid).myTEXTout(24 - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
-                    VertAxis10pc(0).X = PlotOriginXPos
-                    VertAxis10pc(0).Y = PlotOriginYPos - ((Cases(Caseid).myTAIRSSWout(24 - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
+                    ExtPoints(0).Y = PlotOriginYPos - ((Cases(Caseid).myTEXTout(24 - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
+                    InPoints(0).X = PlotOriginXPos
+                    InPoints(0).Y = PlotOriginYPos - ((Cases(Caseid).myTAIRSSWout(24 - 1)) - minTemp) * PlotHeight / (maxTemp - minTemp)
                     ' drawing the actual axes. X-Axis first
                     Call drawline(pnlPDAResults, PlotOriginXPos, PlotOriginYPos, PlotOriginXPos + PlotWidth, PlotOriginYPos, System.Windows.Media.Colors.Black, 2)
                     ' Y-Axis last
@@ -209,8 +195,7 @@ Partial Public Class frmCaseUC
                                                   11, Brushes.Black)
                         textWidth = TextFT.Width
 
-                        sInsideColor = "Operative Temp"
-                        Call addsometext(pnlPDAResults, sInsideColor, PlotOriginXPos + 150, 10, inColor, 0)
+                        Call addsometext(pnlPDAResults, "Operative Temp", PlotOriginXPos + 150, 10, inColor, 0)
                     Else
                         sYAxisLabel = "Cooling/Heating Load (W)"
                         TextFT = New FormattedText(sYAxisLabel,
@@ -220,10 +205,8 @@ Partial Public Class frmCaseUC
                                                   11, Brushes.Black)
                         textWidth = TextFT.Width
 
-                        sCoolingColor = "Cooling negative"
-                        sHeatingColor = "Heating positve"
-                        Call addsometext(pnlPDAResults, sCoolingColor, PlotOriginXPos + 150, 10, System.Windows.Media.Colors.Blue, 0)
-                        Call addsometext(pnlPDAResults, sHeatingColor, PlotOriginXPos + 250, 10, System.Windows.Media.Colors.Red, 0)
+                        Call addsometext(pnlPDAResults, "Cooling negative", PlotOriginXPos + 150, 10, System.Windows.Media.Colors.Blue, 0)
+                        Call addsometext(pnlPDAResults, "Heating positve", PlotOriginXPos + 250, 10, System.Windows.Media.Colors.Red, 0)
                     End If
 
                     ' The Y label is moved down by half its measured width so the rotated text is
@@ -235,11 +218,11 @@ Partial Public Class frmCaseUC
                         Call drawline(pnlPDAResults, PlotOriginXPos + 120, 17, PlotOriginXPos + 145, 17, inColor, 2)
                         Call drawline(pnlPDAResults, PlotOriginXPos + 250, 17, PlotOriginXPos + 275, 17, extColor, 2)
                         ' draw the exterior data next
-                        Call plotDataNoOverflow(pnlPDAResults, VertAxis, extColor, PlotOriginYPos - PlotHeight, PlotOriginXPos, PlotOriginYPos, PlotOriginXPos + PlotWidth, 0, 0)
+                        Call plotDataNoOverflow(pnlPDAResults, ExtPoints, extColor, PlotOriginYPos - PlotHeight, PlotOriginXPos, PlotOriginYPos, PlotOriginXPos + PlotWidth, 0, 0)
                         ' draw interior data
-                        Call plotDataNoOverflow(pnlPDAResults, VertAxis10pc, inColor, PlotOriginYPos - PlotHeight, PlotOriginXPos, PlotOriginYPos, PlotOriginXPos + PlotWidth, 0, 0)
+                        Call plotDataNoOverflow(pnlPDAResults, InPoints, inColor, PlotOriginYPos - PlotHeight, PlotOriginXPos, PlotOriginYPos, PlotOriginXPos + PlotWidth, 0, 0)
                     Else
-                        Call plotDataNoOverflow(pnlPDAResults, VertAxis10pc, System.Windows.Media.Colors.Blue, PlotOriginYPos - PlotHeight, PlotOriginXPos, PlotOriginYPos, PlotOriginXPos + PlotWidth, 1, setY)
+                        Call plotDataNoOverflow(pnlPDAResults, InPoints, System.Windows.Media.Colors.Blue, PlotOriginYPos - PlotHeight, PlotOriginXPos, PlotOriginYPos, PlotOriginXPos + PlotWidth, 1, setY)
                     End If
                     txtInsufDataForPlotResults.Visibility = Visibility.Hidden
                     cmdSSheet.IsEnabled = True
@@ -311,7 +294,7 @@ Partial Public Class frmCaseUC
         Dim ZEL(2, 2, 2) As Single             'accumulated Z matrix
         Dim ZELP(2, 2, 2) As Single           'current layer matrix
         Dim NL As Long
-        Dim I As Long, J As Long, L As Long, L1 As Long, L2 As Long, NCAP As Long
+        Dim I As Long, J As Long, L1 As Long, L2 As Long, NCAP As Long
         Dim Cycle As Single
         Dim ROUT As Single, RIN As Single
         Dim ITYP As Long, ICOUNT As Long

@@ -136,9 +136,9 @@ Partial Public Class frmCaseUC
     Private Sub CalcInternalHeatCapacities(ByRef IGAP() As Long, ByRef NLAY As Long, ByRef ConductivityPASS() As Single, ByRef Thickness() As Single, ByRef RLAY() As Single, ByRef CmUserSpecifiedDepth As Single, ByRef SHC() As Single, ByRef Density() As Single, ByRef Cm100 As Single, ByRef Cm30 As Single, ByRef CmUser As Single, ByRef Cm100Depth As Single, ByRef Cm30Depth As Single, ByRef CmUserDepth As Single)
 
         Dim ConductivityEQV(20) As Single
-        Dim TooCalc As Single
-        Dim TooTemp1 As Single
-        Dim TooTemp2 As Single
+        Dim DepthToInsulation As Single
+        Dim HalfThickness As Single
+        Dim TotalThickness As Single
         Dim TooTarget As Single
         Dim Depth As Single
         Dim FOUND As Long
@@ -153,8 +153,8 @@ Partial Public Class frmCaseUC
         Next
 
         FOUND = 0
-        TooCalc = 0
-        TooTemp2 = 0
+        DepthToInsulation = 0
+        TotalThickness = 0
 
         Cm30Depth = 30     'initialize the integration depth for Cm30
         Cm100Depth = 100   'initialize the integration depth for Cm100
@@ -170,10 +170,10 @@ Partial Public Class frmCaseUC
         Next
 
         For i = 1 To NLAY
-            TooTemp2 = TooTemp2 + Thickness(i)
+            TotalThickness = TotalThickness + Thickness(i)
         Next
 
-        TooTemp1 = TooTemp2 / 2
+        HalfThickness = TotalThickness / 2
         i = 1
 
         ' Only the first layer below TooTarget counts. Depth becomes the total thickness above it,
@@ -182,7 +182,7 @@ Partial Public Class frmCaseUC
             If FOUND = 0 And (ConductivityEQV(i) < TooTarget) Then
                 FOUND = 1
                 For j = 1 To i - 1
-                    TooCalc = TooCalc + Thickness(j)
+                    DepthToInsulation = DepthToInsulation + Thickness(j)
                 Next
             End If
 
@@ -190,13 +190,13 @@ Partial Public Class frmCaseUC
 
         Loop
 
-        Depth = TooCalc
+        Depth = DepthToInsulation
 
         ' With no low-conductivity layer, Depth is half the total thickness, and it is never more
         ' than that. Layers of 100, 50 and 100 with layer 2 below 0.08 give Depth 100 (half is
         ' 125).
-        If FOUND = 0 Then Depth = TooTemp1
-        If TooTemp1 < Depth Then Depth = TooTemp1
+        If FOUND = 0 Then Depth = HalfThickness
+        If HalfThickness < Depth Then Depth = HalfThickness
         ' Each integration depth is capped at Depth, which is at most the total thickness. With
         ' positive thicknesses, the loops below therefore stop before i passes NLAY.
         If Depth < Cm30Depth Then Cm30Depth = Depth
@@ -328,12 +328,12 @@ Partial Public Class frmCaseUC
     Private Sub drawSelectedSurf(ByRef cube As Model3DGroup, ByVal p0s As Point3D, ByVal p1s As Point3D, ByVal p2s As Point3D, ByVal p3s As Point3D, ByVal windowID As Integer)
         Dim mesh = New MeshGeometry3D()
         Dim buf As New GeometryModel3D()
-        Dim Brush2 As New SolidColorBrush()
-        Brush2.Color = Colors.Green
-        Brush2.Opacity = 0.3
-        Dim Lightpurplediffuse As New DiffuseMaterial(Brush2)
+        Dim highlightBrush As New SolidColorBrush()
+        highlightBrush.Color = Colors.Green
+        highlightBrush.Opacity = 0.3
+        Dim frontDiffuse As New DiffuseMaterial(highlightBrush)
         ' Both materials use the same brush, so front and back faces look alike.
-        Dim whitediffuse As New DiffuseMaterial(Brush2)
+        Dim backDiffuse As New DiffuseMaterial(highlightBrush)
         Dim n As Vector3D
         n = calcnormal(p0s, p1s, p2s)
         n.Normalize()
@@ -353,8 +353,8 @@ Partial Public Class frmCaseUC
         drawRect(mesh, p0s, p1s, p2s, p3s)
         drawRect(mesh, p0, p1, p2, p3)
 
-        buf = New GeometryModel3D(mesh, Lightpurplediffuse)
-        buf.BackMaterial = whitediffuse
+        buf = New GeometryModel3D(mesh, frontDiffuse)
+        buf.BackMaterial = backDiffuse
         cube.Children.Add(buf)
         ' Each call creates a new mesh, so this dictionary key is never a duplicate.
         meshes.Add(mesh, windowID)
@@ -367,11 +367,11 @@ Partial Public Class frmCaseUC
 
             Dim mesh = New MeshGeometry3D()
             Dim buf As New GeometryModel3D()
-            Dim Brush2 As New SolidColorBrush()
-            Brush2.Color = Colors.LightBlue
-            Brush2.Opacity = 0.3
-            Dim Lightpurplediffuse As New DiffuseMaterial(Brush2)
-            Dim whitediffuse As New DiffuseMaterial(Brush2)
+            Dim glassBrush As New SolidColorBrush()
+            glassBrush.Color = Colors.LightBlue
+            glassBrush.Opacity = 0.3
+            Dim frontDiffuse As New DiffuseMaterial(glassBrush)
+            Dim backDiffuse As New DiffuseMaterial(glassBrush)
             Dim n As Vector3D
             n = calcnormal(p0, p1, p2)
             n.Normalize()
@@ -409,8 +409,8 @@ Partial Public Class frmCaseUC
             Next i
 
 
-            buf = New GeometryModel3D(mesh, Lightpurplediffuse)
-            buf.BackMaterial = whitediffuse
+            buf = New GeometryModel3D(mesh, frontDiffuse)
+            buf.BackMaterial = backDiffuse
             cube.Children.Add(buf)
             meshes.Add(mesh, windowID)
         End If
