@@ -9,10 +9,8 @@ Partial Public Class frmCaseUC
 
     Private Sub drawShade(ByRef cube As Model3DGroup, ByVal p0 As Point3D, ByVal p1 As Point3D, ByVal p2 As Point3D, ByVal p3 As Point3D, ByVal w_length As Double, ByVal w_height As Double, ByVal shd(,,) As Single, ByVal w_mult As Integer, ByVal shadeID As Integer)
 
-        Dim height As Double
         Dim area As Double
-        height = w_height
-        area = height * w_length
+        area = w_height * w_length
 
         ' A window with zero or negative area produces no mesh and no entry in meshes.
         If area > 0 Then
@@ -148,10 +146,8 @@ Partial Public Class frmCaseUC
 
     Private Sub drawBlind(ByRef cube As Model3DGroup, ByVal p0 As Point3D, ByVal p1 As Point3D, ByVal p2 As Point3D, ByVal p3 As Point3D, ByVal w_length As Double, ByVal w_height As Double, ByVal w_mult As Integer, ByVal blindID As Integer)
 
-        Dim height As Double
         Dim area As Double
-        height = w_height
-        area = height * w_length
+        area = w_height * w_length
 
         ' A window with zero or negative area produces no mesh and no entry in meshes.
         If area > 0 Then
@@ -173,8 +169,6 @@ Partial Public Class frmCaseUC
             Dim shd_d As Double 'empty area between adjacent blinds
             Dim shd_w As Double 'blinds (overall) width
             Dim shd_h As Double 'blinds (overall) height
-            Dim vtp3 As Vector3D
-            vtp3 = New Vector3D(0, 0, 0)
             Dim vtp4 As Vector3D
             vtp4 = New Vector3D(0, 0, 0)
 
@@ -369,17 +363,10 @@ Partial Public Class frmCaseUC
     ''' p0..p3.
     ''' </summary>
     Private Sub drawMeshBothSides(ByRef m1 As MeshGeometry3D, ByRef m2 As MeshGeometry3D, ByVal p0 As Point3D, ByVal p1 As Point3D, ByVal p2 As Point3D, ByVal p3 As Point3D)
-        Dim l_length As Double
-        Dim l_height As Double
-
         Dim vtp1 As Vector3D
         vtp1 = p1 - p0
 
-        l_length = vtp1.Length
-
         Dim vtp2 As Vector3D = p3 - p0
-
-        l_height = vtp2.Length
 
         ' Insets the rectangle by 40% of the length at each end and 10% of the height at each end.
         ' This leaves the middle 20% by 80%, so a 5 by 3 panel gives a 1 by 2.4 rectangle.

@@ -7,7 +7,6 @@ Imports System.Windows.Media.Animation
 Imports System.Windows.Media.Media3D
 
 
-Imports System.Windows.Controls.DataVisualization.Charting
 
 
 
@@ -69,7 +68,6 @@ Partial Public Class frmCaseUC
 
         Dim DWIDTH As New Vector3D
         Dim DHEIGHT As New Vector3D
-        Dim Dhorizontal As New Vector3D
         Dvertical = New Vector3D
 
         DWIDTH = p1 - p0
@@ -431,14 +429,14 @@ Partial Public Class frmCaseUC
     ''' 3} sorts to {2, 3, 5, 8} and gives 3, while {1, 1, 3, 4} gives 1.
     ''' </summary>
     Private Function min2nd(ByVal arr) As Double
-        Dim arrUniqueSorted(3) As Double
+        Dim arrSorted(3) As Double
 
         ' Array.Copy throws if arr holds fewer than four elements. Any elements after the fourth
         ' are ignored.
-        Array.Copy(arr, arrUniqueSorted, 4)
+        Array.Copy(arr, arrSorted, 4)
 
-        Array.Sort(arrUniqueSorted)
-        min2nd = arrUniqueSorted(1)
+        Array.Sort(arrSorted)
+        min2nd = arrSorted(1)
 
     End Function
     ' Result is index of closest value

@@ -23,7 +23,6 @@ Partial Public Class frmCaseUC
     ''' (0,0,1). Points outside the inscribed circle get z = 0.
     ''' </summary>
     Private Function getNormalisedPos(ByVal pos As Point) As Vector3D
-        Dim p As Vector3D
         Dim px As Double = pos.X / (mainViewport.ActualWidth / 2)
         Dim py As Double = pos.Y / (mainViewport.ActualHeight / 2)
         px = px - 1 ' origin at center
@@ -31,8 +30,7 @@ Partial Public Class frmCaseUC
         Dim lenSqr As Double = 1.0 - px * px - py * py
         Dim pz As Double
         If lenSqr > 0 Then pz = Sqrt(lenSqr) Else pz = 0
-        p = New Vector3D(px, py, pz)
-        Return p
+        Return New Vector3D(px, py, pz)
     End Function
 
     Private Sub mainViewport_MouseLeftButtonUp(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
@@ -111,14 +109,14 @@ Partial Public Class frmCaseUC
         End If
         setCamera()
 
-        Dim oldpos As Point3D
-        oldpos = New Point3D(0, 0, 0)
+        Dim newpos As Point3D
+        newpos = New Point3D(0, 0, 0)
         ' Rescales this camera to the new radius and keeps its current direction.
         With AWPerspectiveCamera
-            oldpos.X = camRadius * .Position.X / System.Math.Sqrt(System.Math.Pow(.Position.X, 2) + System.Math.Pow(.Position.Y, 2) + System.Math.Pow(.Position.Z, 2))
-            oldpos.Y = camRadius * .Position.Y / System.Math.Sqrt(System.Math.Pow(.Position.X, 2) + System.Math.Pow(.Position.Y, 2) + System.Math.Pow(.Position.Z, 2))
-            oldpos.Z = camRadius * .Position.Z / System.Math.Sqrt(System.Math.Pow(.Position.X, 2) + System.Math.Pow(.Position.Y, 2) + System.Math.Pow(.Position.Z, 2))
-            .Position = oldpos
+            newpos.X = camRadius * .Position.X / System.Math.Sqrt(System.Math.Pow(.Position.X, 2) + System.Math.Pow(.Position.Y, 2) + System.Math.Pow(.Position.Z, 2))
+            newpos.Y = camRadius * .Position.Y / System.Math.Sqrt(System.Math.Pow(.Position.X, 2) + System.Math.Pow(.Position.Y, 2) + System.Math.Pow(.Position.Z, 2))
+            newpos.Z = camRadius * .Position.Z / System.Math.Sqrt(System.Math.Pow(.Position.X, 2) + System.Math.Pow(.Position.Y, 2) + System.Math.Pow(.Position.Z, 2))
+            .Position = newpos
         End With
     End Sub
 

@@ -19,8 +19,7 @@ Partial Public Class frmCaseUC
                     MsgBox("Please enter a valid number", MsgBoxStyle.Critical, "Error")
                 Else
                     Cases(Caseid).sngMetabolism = CSng(sender.Text)
-                    Dim intGainsType1 As Integer = CInt(sender.Tag)
-                    If intGainsType1 = 2 Then
+                    If CInt(sender.Tag) = 2 Then
                         warn_OccupantPower.isDone(True)
                     End If
                     convertGain(-999)
@@ -55,7 +54,7 @@ Partial Public Class frmCaseUC
 
                 ' Types 0 to 2 add into the same hourly array, so overlapping schedules sum. The
                 ' amount added is sngDisplayGain, not sngGainPower.
-                For intGainsType = 0 To 2
+                For intGainsType = 0 To intGainCategories - 1
                     ' Loop through hours (accounting for fact that gains can turn on and off at different hours)
                     If Cases(Caseid).intGainsOff(intGainsType) - Cases(Caseid).intGainsOn(intGainsType) > 0 Then
                         ' The off hour is exclusive: on 9, off 17 adds the gain to hours 9 to 16,
