@@ -413,15 +413,15 @@ Partial Public Class frmCaseUC
 
     Private Sub cmdRestoreDefaults_Click(sender As Object, e As RoutedEventArgs) Handles cmdRestoreDefaults.Click
         'Delete User Values and replace with defaults
-        txtOccupantPower.Text = 70.0F
-        txtGroundReflectanceExp.Text = 0.2F
+        txtOccupantPower.Text = sngDefaultMetabolism
+        txtGroundReflectanceExp.Text = sngDefaultGroundReflectance
         txtExtSurfResVert.Text = sngDefaultRso_in(0)
         txtExtSurfResHoriz.Text = sngDefaultRso_in(1)
         txtIntSurfResVert.Text = sngDefaultRsi_in(0)
         txtIntSurfResHoriz.Text = sngDefaultRsi_in(1)
-        cmbTurbidityExp.SelectedIndex = 1
-        txtPcgRad.Text = 50.0F
-        txtFreshAirExp.Text = 12.0F
+        cmbTurbidityExp.SelectedIndex = intDefaultTurbClass - 1
+        txtPcgRad.Text = sngDefaultPcgRad
+        txtFreshAirExp.Text = sngDefaultFreshAir
 
     End Sub
 

@@ -62,8 +62,8 @@ Partial Public Class frmCaseUC
         Next
 
         'Need a single dimension variable to sort
-        Dim array_min_max(1) As Double
-        Dim array_min_max1(1) As Double
+        Dim dblMinY(1) As Double
+        Dim dblMaxY(1) As Double
         Dim array_min_max_2(23) As Double
 
         For fg = 0 To 23
@@ -76,14 +76,14 @@ Partial Public Class frmCaseUC
 
         ' Index 0 is the gain series with the axis extents. Index 1 is the ventilation series with
         ' its own data range, e.g. 0.5 to 3 ac/h.
-        array_min_max(0) = minLoad
-        array_min_max1(0) = maxLoad
+        dblMinY(0) = minLoad
+        dblMaxY(0) = maxLoad
 
-        array_min_max(1) = array_min_max_2(0)
-        array_min_max1(1) = array_min_max_2(23)
+        dblMinY(1) = array_min_max_2(0)
+        dblMaxY(1) = array_min_max_2(23)
 
         'then plot as appropriate... 
-        Call premarkpoint(pnlLoadResults, PlotOriginXPos, best_y, best_x, ally, array_min_max, array_min_max1, sngPlotHFluxes)
+        Call premarkpoint(pnlLoadResults, PlotOriginXPos, best_y, best_x, ally, dblMinY, dblMaxY, sngPlotHFluxes)
 
     End Sub
 
@@ -102,8 +102,8 @@ Partial Public Class frmCaseUC
         Dim best_x As Integer = plotwidth - 70
         Dim ally As Integer = plotheight - 70
         Dim fg As Integer
-        Dim min_max_array(3) As Double
-        Dim min_max_array1(3) As Double
+        Dim dblMinY(3) As Double
+        Dim dblMaxY(3) As Double
 
         Me.pnlFluxResults.Children.Clear()
 
@@ -139,12 +139,12 @@ Partial Public Class frmCaseUC
 
         ' All four series share the same flux extents.
         For fg = 0 To 3
-            min_max_array(fg) = minFlux
-            min_max_array1(fg) = maxFlux
+            dblMinY(fg) = minFlux
+            dblMaxY(fg) = maxFlux
         Next
 
         'then plot as appropriate... 
-        Call premarkpoint(pnlFluxResults, PlotOriginXPos, best_y, best_x, ally, min_max_array, min_max_array1, sngPlotFluxes)
+        Call premarkpoint(pnlFluxResults, PlotOriginXPos, best_y, best_x, ally, dblMinY, dblMaxY, sngPlotFluxes)
 
     End Sub
 
@@ -164,8 +164,8 @@ Partial Public Class frmCaseUC
             Dim best_x As Integer = plotwidth - 70
             Dim ally As Integer = plotheight - 70
 
-            Dim miny, maxy As Single
-            Dim dfactor, maxx, minx, maxTint As Single
+            Dim sngFlowMin, sngTempMax As Single
+            Dim dfactor, maxx, sngTempMin, sngFlowMax As Single
             Dim tempx, tempy1 As Double
             Dim lowerY, upperY As Double
             Dim interval As Double
@@ -177,38 +177,38 @@ Partial Public Class frmCaseUC
 
             'calculate extents for admittance
             dfactor = 0.25
-            ' maxx is the 24-hour period of each sine. minx and maxy bound the temperature scale,
-            ' and miny and maxTint bound the heat-flow scale.
+            ' maxx is the 24-hour period of each sine. sngTempMin and sngTempMax bound the temperature scale,
+            ' and sngFlowMin and sngFlowMax bound the heat-flow scale.
             maxx = 24
-            minx = -1
-            maxy = 1
-            miny = -8
-            maxTint = 8
+            sngTempMin = -1
+            sngTempMax = 1
+            sngFlowMin = -8
+            sngFlowMax = 8
 
             'adjust plot extents
-            lowerY = dfactor * Math.Ceiling(minx / dfactor)
-            upperY = dfactor * Math.Floor(maxy / dfactor)
+            lowerY = dfactor * Math.Ceiling(sngTempMin / dfactor)
+            upperY = dfactor * Math.Floor(sngTempMax / dfactor)
             interval = (upperY - lowerY) / dfactor + 1
 
             'plot X axis (Hours of the day)
-            For degC = 1 To 24
+            For hr = 1 To 24
                 ' Vertical gridlines fall at each hour, spaced best_x / 24 apart.
-                tempx = ((degC * best_x)) / 24
+                tempx = ((hr * best_x)) / 24
                 Call drawline(pnlAdmittanceResults, PlotOriginXPos + Convert.ToInt32(tempx), PlotOriginYPos, PlotOriginXPos + Convert.ToInt32(tempx), PlotOriginYPos - ally, Colors.LightGray, 1)
-                If degC < 0 Then
-                    Call addsometext(pnlAdmittanceResults, Convert.ToString(degC), PlotOriginXPos + Convert.ToInt32(tempx) - 3, PlotOriginYPos, Colors.Black, 0)
+                If hr < 0 Then
+                    Call addsometext(pnlAdmittanceResults, Convert.ToString(hr), PlotOriginXPos + Convert.ToInt32(tempx) - 3, PlotOriginYPos, Colors.Black, 0)
                 Else
-                    Call addsometext(pnlAdmittanceResults, Convert.ToString(degC), PlotOriginXPos + Convert.ToInt32(tempx) - 6, PlotOriginYPos, Colors.Black, 0)
+                    Call addsometext(pnlAdmittanceResults, Convert.ToString(hr), PlotOriginXPos + Convert.ToInt32(tempx) - 6, PlotOriginYPos, Colors.Black, 0)
                 End If
 
-            Next degC
+            Next hr
 
 
             '''''' DON'T PLOT RH Y AXIS BUT WORK ON DERIVED SCALE FROM LH
             For j = lowerY To upperY Step dfactor
 
                 'Plot LHS lines
-                tempy1 = ((j - minx) * ally) / (maxy - minx)
+                tempy1 = ((j - sngTempMin) * ally) / (sngTempMax - sngTempMin)
                 ' The zero line is drawn heavier. A tolerance is used instead of equality because
                 ' j is a stepped floating value.
                 If Math.Abs(j) < 0.0001 Then
@@ -230,19 +230,19 @@ Partial Public Class frmCaseUC
                 surfPoints(hr).X = PlotOriginXPos + ((hr * best_x)) / 24
                 ' Blue curve: a unit sine with a 24-hour period on the -1..1 scale. Hour 6 reaches
                 ' the top edge and hour 18 the bottom axis.
-                surfPoints(hr).Y = PlotOriginYPos - ((((Math.Sin(hr * 2 * Math.PI / maxx)) - minx) * (ally)) / (maxy - minx))
+                surfPoints(hr).Y = PlotOriginYPos - ((((Math.Sin(hr * 2 * Math.PI / maxx)) - sngTempMin) * (ally)) / (sngTempMax - sngTempMin))
                 surfPoints1(hr).X = PlotOriginXPos + ((hr * best_x)) / 24
                 ' Purple curve: the lblYVAlExp value times a sine shifted earlier by lblLagYVAlExp
                 ' hours, scaled on the -8..8 range. With 4 and a lag of 2, hour 4 gives 4, drawn
                 ' at (4 + 8)/16 = 75% of ally. These boxes must hold numbers, since
                 ' Convert.ToSingle throws FormatException otherwise.
-                surfPoints1(hr).Y = PlotOriginYPos - ((((Convert.ToSingle(lblYVAlExp.Text) * Math.Sin(((hr + Convert.ToSingle(lblLagYVAlExp.Text)) / maxx) * 2 * Math.PI)) - miny) * ally) / (maxTint - miny))
+                surfPoints1(hr).Y = PlotOriginYPos - ((((Convert.ToSingle(lblYVAlExp.Text) * Math.Sin(((hr + Convert.ToSingle(lblLagYVAlExp.Text)) / maxx) * 2 * Math.PI)) - sngFlowMin) * ally) / (sngFlowMax - sngFlowMin))
                 If rbConstructionExternal.IsChecked Then
                     surfPoints2(hr).X = PlotOriginXPos + ((hr * best_x)) / 24
                     ' Green curve, external constructions only: lblDFactVAlExp times lblUVAlExp
                     ' times a sine delayed by lblSFLagVAlExp hours. For other constructions
                     ' surfPoints2 stays at (0,0) and is not drawn.
-                    surfPoints2(hr).Y = PlotOriginYPos - (((Convert.ToSingle(lblDFactVAlExp.Text) * Convert.ToSingle(lblUVAlExp.Text) * Math.Sin(((hr - Convert.ToSingle(lblSFLagVAlExp.Text)) / maxx) * 2 * Math.PI)) - miny) * ally) / (maxTint - miny)
+                    surfPoints2(hr).Y = PlotOriginYPos - (((Convert.ToSingle(lblDFactVAlExp.Text) * Convert.ToSingle(lblUVAlExp.Text) * Math.Sin(((hr - Convert.ToSingle(lblSFLagVAlExp.Text)) / maxx) * 2 * Math.PI)) - sngFlowMin) * ally) / (sngFlowMax - sngFlowMin)
                 End If
             Next
 
@@ -255,7 +255,7 @@ Partial Public Class frmCaseUC
             Call addsometext(Me.pnlAdmittanceResults, "Hour of Day", PlotOriginXPos + best_x / 2 - 20, PlotOriginYPos + 20, Colors.Black, 0)
             Call addTextRotated(Me.pnlAdmittanceResults, "Temperature Deviation (K)", PlotOriginXPos - 45, PlotOriginYPos - 55, Colors.Black, -90)
             Call addTextRotated(Me.pnlAdmittanceResults, "Surface Heat Flow (W/m²K)", PlotOriginXPos + best_x + 20, PlotOriginYPos - 55, Colors.Black, -90)
-            Call addsometext(Me.pnlAdmittanceResults, "Int Environmental Temp", PlotOriginXPos + shpElementWidth, 10, Colors.Blue, 0)
+            Call addsometext(Me.pnlAdmittanceResults, "Int Environmental Temp", PlotOriginXPos + 30, 10, Colors.Blue, 0)
             Call drawline(Me.pnlAdmittanceResults, PlotOriginXPos + 0, 17, PlotOriginXPos + 25, 17, Colors.Blue, 2)
             Call addsometext(Me.pnlAdmittanceResults, "Int Surface Heat Flow", PlotOriginXPos + 185, 10, Colors.Purple, 0)
             Call drawline(Me.pnlAdmittanceResults, PlotOriginXPos + 155, 17, PlotOriginXPos + 180, 17, Colors.Purple, 2)

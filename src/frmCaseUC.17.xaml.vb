@@ -2,7 +2,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media.Media3D
-Imports System.Windows.Controls.DataVisualization.Charting
 
 Partial Public Class frmCaseUC
     Inherits UserControl

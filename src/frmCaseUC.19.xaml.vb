@@ -13,10 +13,10 @@ Partial Public Class frmCaseUC
         ' in ground.
         If Cases(Caseid).PDADepth > -999 And Cases(Caseid).PDALength > -999 And Cases(Caseid).sngIAMEXT(5) = 1 Then
 
-            Dim j As Single = 0
+            Dim sngPerimeter As Single = 0
             Dim FloorCount As Integer = 0
-            Dim sngFloorArea As Single = 0
-            Dim sngFoundationInsuThickness As Single = 0
+            Dim sngWallThickness As Single = 0
+            Dim sngFloorResistance As Single = 0
 
             For i = 0 To 3
                 sngFoundationThickness(i) = 0
@@ -30,16 +30,16 @@ Partial Public Class frmCaseUC
                 Next
 
 
-                ' Walls 0 and 2 add the length and walls 1 and 3 add the depth, so j is the
+                ' Walls 0 and 2 add the length and walls 1 and 3 add the depth, so sngPerimeter is the
                 ' perimeter of the edges that are in ground.
                 If i = 0 Or i = 2 Then
-                    j = j + Cases(Caseid).PDALength
+                    sngPerimeter = sngPerimeter + Cases(Caseid).PDALength
                 Else
-                    j = j + Cases(Caseid).PDADepth
+                    sngPerimeter = sngPerimeter + Cases(Caseid).PDADepth
                 End If
-                ' sngFloorArea sums the layer thickness of each counted wall; it is divided by
+                ' sngWallThickness sums the layer thickness of each counted wall; it is divided by
                 ' FloorCount below to give their mean.
-                sngFloorArea = sngFloorArea + sngFoundationThickness(i)
+                sngWallThickness = sngWallThickness + sngFoundationThickness(i)
 
 NextWall:
 
@@ -52,23 +52,23 @@ NextWall:
                 Cases(Caseid).sngUValue(5) = 0.01
                 GoTo SkipCalc
             Else
-                sngFloorArea = sngFloorArea / FloorCount
+                sngWallThickness = sngWallThickness / FloorCount
 
 
                 ' P1 is the floor area over half the exposed perimeter. For example, 100 m2 with
-                ' two exposed edges of 10 m gives j = 20 and P1 = 100 / 10 = 10.
-                Dim P1 As Single = Cases(Caseid).sngAWall(5) / (0.5 * j)
+                ' two exposed edges of 10 m gives sngPerimeter = 20 and P1 = 100 / 10 = 10.
+                Dim P1 As Single = Cases(Caseid).sngAWall(5) / (0.5 * sngPerimeter)
 
                 For k = 0 To Cases(Caseid).NLAY_in(5) - 1
                     ' Each slab layer adds its thickness over its conductivity, so this sums
                     ' resistances. A layer with material -1 adds nothing, as in the loop below.
                     If Cases(Caseid).intWallMaterialID(5, k) > -1 Then
-                        sngFoundationInsuThickness = sngFoundationInsuThickness + (Cases(Caseid).sngThickness(5, k) * 0.001) / MaterialFile.Fabrics(CInt(Cases(Caseid).intWallMaterialID(5, k))).ThermalConductivity
+                        sngFloorResistance = sngFloorResistance + (Cases(Caseid).sngThickness(5, k) * 0.001) / MaterialFile.Fabrics(CInt(Cases(Caseid).intWallMaterialID(5, k))).ThermalConductivity
                     End If
                 Next
                 ' P2 is the averaged wall thickness plus the ground conductivity times the inner,
                 ' insulation and outer resistances, so it comes out as a thickness.
-                Dim P2 As Single = sngFloorArea + sngCondGround * (Cases(Caseid).Rsi_in(1) + sngFoundationInsuThickness + Cases(Caseid).Rso_in(1))
+                Dim P2 As Single = sngWallThickness + sngCondGround * (Cases(Caseid).Rsi_in(1) + sngFloorResistance + Cases(Caseid).Rso_in(1))
 
                 ' The log form applies while P2 is below P1. Thicker or better insulated floors
                 ' use the linear form instead.
@@ -89,7 +89,7 @@ SkipCalc:
                 ' Layer arrays start at 1, so slab layer m-1 fills slot m. A layer with material
                 ' -1 leaves its slot as it was.
                 If Cases(Caseid).intWallMaterialID(5, m - 1) > -1 Then
-                    T_in(m) = CSng(Cases(Caseid).sngThickness(5, m - 1))
+                    T_in(m) = Cases(Caseid).sngThickness(5, m - 1)
                     ' The last two entries of the fabric list get gap flags 2 and 1; every other
                     ' fabric gets 0.
                     If Cases(Caseid).intWallMaterialID(5, m - 1) = MaterialFile.NumOfFabrics - 1 - 1 Then
@@ -118,9 +118,8 @@ SkipCalc:
             IGAP_in(Cases(Caseid).NLAY_in(5) + 1) = 0
             Res_in(Cases(Caseid).NLAY_in(5) + 1) = 1
 
-            Dim L As Integer = Cases(Caseid).NLAY_in(5) + 1
 
-            AdcalcVB(L, 1, Cases(Caseid).Rso_in(1), Cases(Caseid).Rsi_in(1), ITyp_in, IGAP_in, T_in, CON_in, RHO_in, CP_in, Res_in, _
+            AdcalcVB(Cases(Caseid).NLAY_in(5) + 1, 1, Cases(Caseid).Rso_in(1), Cases(Caseid).Rsi_in(1), ITyp_in, IGAP_in, T_in, CON_in, RHO_in, CP_in, Res_in, _
                      outy, outPHIY, outF, outPHIF, outSF, outPHISF, outUWAL, outArealHeatCapacity, RLAY_in)
 
             ' Only Y, decrement factor and SF with their lags are stored. outUWAL is not written
