@@ -1,4 +1,0 @@
-Partial Public Class frmCaseUC
-    Inherits System.Windows.Controls.UserControl
-
-End Class

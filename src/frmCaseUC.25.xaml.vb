@@ -1,7 +1,0 @@
-Partial Public Class frmCaseUC
-    Inherits System.Windows.Controls.UserControl
-
-#Region "Controls"
-#End Region
-
-End Class
