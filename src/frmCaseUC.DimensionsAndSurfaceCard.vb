@@ -157,7 +157,7 @@ Partial Public Class frmCaseUC
         lblWindowHeightUnits.IsEnabled = True
         scrollWindowHeightExp.IsEnabled = True
         txtWindowMultiplier.IsEnabled = True
-        scrollWindowMulitplier.IsEnabled = True
+        scrollWindowMultiplier.IsEnabled = True
         lblGlazingType.IsEnabled = True
         comboGlazingTypeExp.IsEnabled = True
         ' A value of -1 means no glazing has been chosen, so the first entry is shown.

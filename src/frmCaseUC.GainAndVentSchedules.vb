@@ -141,7 +141,7 @@ Partial Public Class frmCaseUC
             scrollClimateChange.ValueChanged, scrollPDALengthExp.ValueChanged, scrollPDADepthExp.ValueChanged, scrollPDAHeightExp.ValueChanged, _
             scrollOccupantsExp.ValueChanged, scrollComputersExp.ValueChanged, scrollLightsExp.ValueChanged, scrollInfiltrationExp.ValueChanged, _
             scrollVentExp.ValueChanged, scrollConstVent.ValueChanged, scrollWindowLengthExp.ValueChanged, scrollWindowHeightExp.ValueChanged, _
-            scrollWindowMulitplier.ValueChanged, scrollLeftFinDepthExp.ValueChanged, scrollLeftFinDistExp.ValueChanged, scrollRightFinDepthExp.ValueChanged, _
+            scrollWindowMultiplier.ValueChanged, scrollLeftFinDepthExp.ValueChanged, scrollLeftFinDistExp.ValueChanged, scrollRightFinDepthExp.ValueChanged, _
             scrollRightFinDistExp.ValueChanged, scrollOverhangDepthExp.ValueChanged, scrollOverhangDistExp.ValueChanged, scrollSillDepthExp.ValueChanged, _
             scrollSillDistExp.ValueChanged, scrollBlindLevelExp.ValueChanged, scrollBlindWidthExp.ValueChanged, scrollBlindSpacingExp.ValueChanged, _
             scrollPlantSetPoint.ValueChanged, scrollOccupantPower.ValueChanged, scrollGroundReflectanceExp.ValueChanged, scrollIntSurfResVert.ValueChanged, _

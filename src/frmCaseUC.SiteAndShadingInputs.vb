@@ -238,7 +238,7 @@ Partial Public Class frmCaseUC
 
         Me.txtWindowMultiplier.Text = ""
         Me.txtWindowMultiplier.IsEnabled = False
-        Me.scrollWindowMulitplier.IsEnabled = False
+        Me.scrollWindowMultiplier.IsEnabled = False
 
         Me.lblGlazingType.IsEnabled = False
         Me.comboGlazingTypeExp.IsEnabled = False

@@ -134,10 +134,6 @@ Public Class RunFacadeData
 
 End Class
 
-Public Class RunFacedeData
-
-End Class
-
 Public Class RunModuleData
 
     Public CavityTemp As Single
