@@ -306,8 +306,12 @@ Partial Public Class frmCaseUC
         End If
 
         ' Latitude, altitude, ground temperature and dry-bulb fields apply only to custom climate
-        ' data; for a database set they are collapsed so they take no layout space.
+        ' data; for a database set they are collapsed so they take no layout space. Rename and
+        ' Delete act on a custom set, Customise on a database set.
         If Cases(Caseid).IsCustomClimateData Then
+            cmdChangeName.IsEnabled = True
+            cmdDelete.IsEnabled = True
+            cmdCustomise.IsEnabled = False
             stackLatitude.Visibility = Windows.Visibility.Visible
             stacktrackLatitudeScale.Visibility = Windows.Visibility.Visible
             tbLatitudeSpacer.Visibility = Windows.Visibility.Visible
@@ -324,6 +328,9 @@ Partial Public Class frmCaseUC
             stackTimeMinDryBulbExp.Visibility = Windows.Visibility.Visible
             tbTimeDryBulbExtremaSpacer.Visibility = Windows.Visibility.Visible
         Else
+            cmdChangeName.IsEnabled = False
+            cmdDelete.IsEnabled = False
+            cmdCustomise.IsEnabled = True
             stackLatitude.Visibility = Windows.Visibility.Collapsed
             stacktrackLatitudeScale.Visibility = Windows.Visibility.Collapsed
             tbLatitudeSpacer.Visibility = Windows.Visibility.Collapsed

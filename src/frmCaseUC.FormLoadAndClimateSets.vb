@@ -12,8 +12,8 @@ Partial Public Class frmCaseUC
             Exit Sub
         End If
 
-        ' This uses the list index directly as a CliDat index, so it is only valid while a custom
-        ' set is selected.
+        ' This uses the list index directly as a CliDat index; the button is enabled only while a
+        ' custom set is selected, where the two agree.
         Cases(Caseid).CliDat(0, cmbClimateDataExp.SelectedIndex).Name = name
 
         cmbClimateDataExp_RefreshList(Caseid)

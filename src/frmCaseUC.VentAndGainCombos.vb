@@ -28,13 +28,13 @@ Partial Public Class frmCaseUC
                     Case 0, 2
                         'If the interval where each window is centered (Room_Length/(# Windows+1)) is larger than the width of the window routine will accept the change
 
-                        If Convert.ToSingle(txtWindowLengthExp.Text) * Convert.ToSingle(sender.Text) <= Cases(Caseid).PDALength Then intError = 0 Else intError = 2
+                        If Cases(Caseid).sngWindowLength(intSurface) * Convert.ToSingle(sender.Text) <= Cases(Caseid).PDALength Then intError = 0 Else intError = 2
 
                     ' All surfaces other than 0 and 2 are checked against PDADepth.
                     Case 1, 3, 4, 5
                         'If the interval where each window is centered (Room_Width/(# Windows+1)) is larger than the width of the window routine will accept the change
 
-                        If Convert.ToSingle(txtWindowLengthExp.Text) * Convert.ToSingle(sender.Text) <= Cases(Caseid).PDADepth Then intError = 0 Else intError = 2
+                        If Cases(Caseid).sngWindowLength(intSurface) * Convert.ToSingle(sender.Text) <= Cases(Caseid).PDADepth Then intError = 0 Else intError = 2
 
                 End Select
             End If
